@@ -104,7 +104,7 @@ Partial Public Class FormMain
             Return index
         Else
 
-            Dim hbitmap As Integer
+            Dim hbitmap As Long
 
             'Si le type doit être crée
             If remote Then

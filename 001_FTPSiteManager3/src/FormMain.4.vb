@@ -385,7 +385,7 @@ Partial Public Class FormMain
 
     Public Sub InitBitmaps()
         Dim strTmp As String = ""
-        Dim baseHandle As Integer
+        Dim baseHandle As Long
 
         ' Bitmaps are loaded only once; RefreshRemoteFiles also calls this when the list is still
         ' empty.

@@ -72,7 +72,7 @@ Partial Public Class FormMain
     Private colExtensions As Collection
     Dim imgIconsSmall As System.Windows.Forms.ImageList
     Dim imgIconsLarge As System.Windows.Forms.ImageList
-    Dim m_util As CLMSystem
+    Dim m_util As New CLMSystem
     Private TimerRemoteDropColde As Collection
     Dim local_mdown As Boolean
     Dim remote_mdown As Boolean

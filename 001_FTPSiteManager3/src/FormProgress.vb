@@ -363,7 +363,7 @@ Public Class FormProgress
             Return col
         Else
             ' Add the icon
-            Dim iconHandle As Integer
+            Dim iconHandle As Long
             If remote = True Then
                 m_iconExtractor.GetIconFromName(strName, 0, iconHandle)
             Else
@@ -463,7 +463,7 @@ Public Class FormProgress
     Private permanentDisplayNames(2) As String
     Public Sub InitBitmaps()
         Dim displayname As String = ""
-        Dim iconHandle As Integer
+        Dim iconHandle As Long
         ' Runs once per instance; later calls keep the existing lists.
         If imgIconsSmall.Images.Count > 0 Then Exit Sub
 

@@ -129,7 +129,7 @@ Public Class LMSystemCombo
 
     Private Function GetBitmap(ByVal itemName As String, ByRef displayName As String) As Integer
 
-        Dim iconHandle As Integer
+        Dim iconHandle As Long
 
         m_iconExtractor.GetIconFromFilename(itemName, 0, iconHandle, displayName)
         ' Each call appends a new image. RefreshComboItems trims back to the three permanent ones
@@ -388,7 +388,7 @@ Public Class LMSystemCombo
 
         InitializeComponent()
 
-        Dim iconHandle As Int32
+        Dim iconHandle As Long
         Dim permanentDisplayName As String = ""
 
         imgSmallIcons.ColorDepth = ColorDepth.Depth32Bit

@@ -1,0 +1,15 @@
+''' <summary>
+''' Splash screen that My.Application shows at start; FormMain_Load closes it.
+''' </summary>
+Public Class FormLoad
+
+    Public Sub New()
+        MyBase.New()
+
+        'This call is required by the Windows Form Designer.
+        InitializeComponent()
+
+        lblVersion.Text = Application.ProductVersion
+    End Sub
+
+End Class
