@@ -37,7 +37,7 @@ Public Class UCExplorerBrowser
 
     ''' <summary>
     ''' Full paths of the project files in the selected folder: the .xsc files and the files with a
-    ''' "GENERAL {" section, joined with "\" as the program's own local paths are.
+    ''' "GENERAL {" section.
     ''' </summary>
     Public Function GetProjects() As String()
         Dim projects As New List(Of String)
@@ -51,7 +51,7 @@ Public Class UCExplorerBrowser
         Array.Sort(files, StringComparer.OrdinalIgnoreCase)
         For Each file As String In files
             If file.EndsWith(".xsc") OrElse HasGeneralSection(file) Then
-                projects.Add(m_selectedFolder.TrimEnd("\"c, "/"c) & "\" & Path.GetFileName(file))
+                projects.Add(file)
             End If
         Next
         Return projects.ToArray()
