@@ -257,7 +257,7 @@ Public Class ScreenTipInfo
     End Property
 
     Private Sub Apply()
-        If _tip Is Nothing Then _tip = New WF.ToolTip()
+        If _tip Is Nothing Then _tip = New WF.ToolTip() With {.ShowAlways = True}
         _tip.ToolTipTitle = If(_caption, "")
         _tip.SetToolTip(_owner, If(String.IsNullOrEmpty(_text), _caption, _text))
     End Sub
