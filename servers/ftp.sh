@@ -8,7 +8,7 @@
 set -eu
 run=${FTPSM_RUN:-/tmp/ftpsm-servers}
 mkdir -p "$run" /var/run/vsftpd/empty
-listening() { ss -ltn "sport = :$1" | grep -q LISTEN; }
+listening() { (exec 3<>"/dev/tcp/127.0.0.1/$1") 2>/dev/null; }
 if [ ! -s "$run/ftp.pem" ]; then
   openssl req -x509 -newkey rsa:2048 -nodes -days 3650 -subj /CN=127.0.0.1 \
     -keyout "$run/ftp.key" -out "$run/ftp.pem" 2>/dev/null
