@@ -215,6 +215,9 @@ Namespace SSH.Client
                 Else
                     connection.EndDownloadFile(work)
                 End If
+                ' SSH.NET's last callbacks may come after the end.
+                total = stream.Length
+                Interlocked.Exchange(done, total)
             End Using
             report()
         End Sub
