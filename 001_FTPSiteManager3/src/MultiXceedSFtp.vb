@@ -135,7 +135,7 @@ Public Class MultiXceedSFtp
     End Sub
 
     Private Sub RemoveSession(key As Integer)
-        If _keyDic.ContainsKey(_xceedDic(key)) Then
+        If _xceedDic(key) IsNot Nothing AndAlso _keyDic.ContainsKey(_xceedDic(key)) Then
             _keyDic.Remove(_xceedDic(key))
         End If
         semaphores(key).Dispose()
