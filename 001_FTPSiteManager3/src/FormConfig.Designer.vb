@@ -42,6 +42,7 @@ Partial Class FormConfig
         Me.Label6 = New System.Windows.Forms.Label()
         Me.butOK = New System.Windows.Forms.Button()
         Me.butCancel = New System.Windows.Forms.Button()
+        Me.ButHelp = New System.Windows.Forms.Button()
         Me.GroupBox3 = New System.Windows.Forms.GroupBox()
         Me.Label12 = New System.Windows.Forms.Label()
         Me.txtMaxTransfer = New System.Windows.Forms.TextBox()
@@ -186,6 +187,11 @@ Partial Class FormConfig
         resources.ApplyResources(Me.butCancel, "butCancel")
         Me.butCancel.Name = "butCancel"
         '
+        'ButHelp
+        '
+        resources.ApplyResources(Me.ButHelp, "ButHelp")
+        Me.ButHelp.Name = "ButHelp"
+        '
         'GroupBox3
         '
         Me.GroupBox3.Controls.Add(Me.Label12)
@@ -259,6 +265,7 @@ Partial Class FormConfig
         Me.Controls.Add(Me.GroupBox3)
         Me.Controls.Add(Me.butCancel)
         Me.Controls.Add(Me.butOK)
+        Me.Controls.Add(Me.ButHelp)
         Me.Controls.Add(Me.GroupBox2)
         Me.Controls.Add(Me.GroupBox1)
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog
@@ -282,6 +289,7 @@ Partial Class FormConfig
     Friend WithEvents Label7 As System.Windows.Forms.Label
     Friend WithEvents butOK As System.Windows.Forms.Button
     Friend WithEvents butCancel As System.Windows.Forms.Button
+    Friend WithEvents ButHelp As System.Windows.Forms.Button
     Friend WithEvents butRemove As System.Windows.Forms.Button
     Friend WithEvents butAdd As System.Windows.Forms.Button
     Friend WithEvents lbTextExtensions As System.Windows.Forms.ListBox

@@ -210,7 +210,7 @@ Friend Class FormConfig
         m_frmmain.OpenHelp(HelpID.Configuration)
     End Sub
 
-    Private Sub ButHelp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ButHelp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButHelp.Click
         HelpDlg()
     End Sub
 

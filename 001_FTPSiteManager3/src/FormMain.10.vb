@@ -105,7 +105,7 @@ Partial Public Class FormMain
         End If
     End Sub
 
-    Private Sub contextualBoutonExecuteServer_Click(sender As Object, e As EventArgs)
+    Private Sub contextualBoutonExecuteServer_Click(sender As Object, e As EventArgs) Handles contextualBoutonExecuteServer.Click
         openServer_click(sender, e)
     End Sub
 

@@ -72,7 +72,7 @@ Partial Public Class FormMain
                         Else
                             ' Only files are counted, so n can be 0 while newer directory entries
                             ' remain.
-                            If DE.dType = DirEntry.DirEntryType.FileType Then n = n + 1
+                            If DE.dType = DirEntryType.DET_FILE Then n = n + 1
                         End If
                     Next
 
@@ -127,7 +127,7 @@ Partial Public Class FormMain
                 For fileIndex = 1 To colFilestoTransfer.Count
                     Dim DE As DirEntry = colFilestoTransfer.Item(fileIndex)
                     ' Directories are left out, so the "x / total" label counts files only.
-                    If DE.dType = DirEntry.DirEntryType.FileType Then m_nbTotalFiles = m_nbTotalFiles + 1
+                    If DE.dType = DirEntryType.DET_FILE Then m_nbTotalFiles = m_nbTotalFiles + 1
                 Next
 
                 m_frmProgress.pbAll.Minimum = 0
@@ -191,6 +191,40 @@ Partial Public Class FormMain
 
     End Function
 
+    ''' <summary>
+    ''' Starts a batch afresh: its totals and speeds, the transfer log, the renames and the choices
+    ''' the conflict dialogs kept from the previous batch.
+    ''' </summary>
+    Private Sub ClearTransferData()
+        m_nbTotalFiles = 0
+        m_nbTransfered = 0
+        m_totalSize = 0
+        m_totalTransfered = 0
+        m_currentFileSize = 0
+        statuses.Clear()
+        SyncLock _speeds
+            _speeds.Clear()
+        End SyncLock
+        SyncLock _avgSpeed
+            _avgSpeed.Clear()
+        End SyncLock
+        renames.Clear()
+        m_frmLog.clear()
+        m_frmFileAlreadyExists.action = False
+        m_frmFileAlreadyExists.canceled = False
+        m_frmTextPopup.canceled = False
+    End Sub
+
+    ''' <summary>
+    ''' Runs on the task StartUpload starts. The transfers UploadFiles starts are attached children
+    ''' of that task, so this stays synchronous and StartUpload's Await ends when they are done.
+    ''' </summary>
+    Private Sub TransferUpload()
+        Thread.CurrentThread.CurrentCulture = m_cultureInfo
+        Thread.CurrentThread.CurrentUICulture = m_cultureInfo
+        multiXceed.UploadFiles(colFilestoTransfer, renames)
+    End Sub
+
     Async Function StartUpload() As Task
         ' TransferUpload runs on the thread pool so the form stays responsive. The Await then
         ' resumes on the UI thread, where the flags below are reset.
@@ -216,7 +250,7 @@ Partial Public Class FormMain
         If CurrentlyConnected() Then
 
 
-            If LocalSelection() = DirEntry.Node.Nothing Then
+            If LocalSelection() = LMFTP_SELECTION_TYPE.NONE Then
                 MsgBox(ResMan.GetString("OneOrMoreItemRequired"), MsgBoxStyle.Exclamation, "")
                 ' The start-page request is cleared here too, so it does not carry over to a later
                 ' upload.
@@ -317,7 +351,7 @@ Partial Public Class FormMain
 
         For itemIndex = 1 To colFilestoTransfer.Count
             Dim DE As DirEntry = colFilestoTransfer.Item(itemIndex)
-            If DE.dType = DirEntry.DirEntryType.FileType Then m_nbTotalFiles += 1
+            If DE.dType = DirEntryType.DET_FILE Then m_nbTotalFiles += 1
             m_totalSize += DE.lSize
         Next
 

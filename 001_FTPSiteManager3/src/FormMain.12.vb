@@ -37,6 +37,16 @@ Partial Public Class FormMain
 
     End Function
 
+    ''' <summary>
+    ''' Runs on the task StartDownload starts; as in TransferUpload, the transfers DownloadFiles
+    ''' starts are attached children of that task. localDir ends with a path separator.
+    ''' </summary>
+    Private Sub do_dwni(ByRef totalBytes As Long, ByVal localDir As String)
+        Thread.CurrentThread.CurrentCulture = m_cultureInfo
+        Thread.CurrentThread.CurrentUICulture = m_cultureInfo
+        multiXceed.DownloadFiles(colFilestoTransfer, renames, localDir)
+    End Sub
+
     Private Async Sub upload_click(sender As Object, e As EventArgs)
         Await upload()
     End Sub
@@ -269,7 +279,6 @@ Partial Public Class FormMain
 
                     End If
 
-                    End
                 End If
             Next
 
@@ -294,6 +303,39 @@ Partial Public Class FormMain
 
         Await DownloadServer(GetServerSelection)
 
+    End Sub
+
+    ''' <summary>
+    ''' Local files or folders dropped on the server list, from listLocal or from another program,
+    ''' are uploaded by TimerRemoteDrop once the drop has returned.
+    ''' </summary>
+    Private Sub listServer_DragDrop(sender As Object, e As System.Windows.Forms.DragEventArgs) Handles listServer.DragDrop
+        If e.Data.GetDataPresent(DataFormats.FileDrop) Then
+            TimerRemoteDropColde = CreateDirEntryCollectionFromFilenames(CType(e.Data.GetData(DataFormats.FileDrop), String()))
+        Else
+            TimerRemoteDropColde = New Collection
+            For Each lvi As ListViewItem In listLocal.SelectedItems
+                If lvi.Tag IsNot Nothing Then TimerRemoteDropColde.Add(lvi.Tag)
+            Next
+        End If
+        TimerRemoteDrop.Enabled = True
+    End Sub
+
+    ''' <summary>
+    ''' A drag starts from either list and is taken only by the other one: the server list while
+    ''' connected, the local list from the server list.
+    ''' </summary>
+    Private Sub list_ItemDrag(sender As Object, e As ItemDragEventArgs) Handles listLocal.ItemDrag, listServer.ItemDrag
+        If CurrentlyConnected() AndAlso Not TransferInProgress Then CType(sender, ListView).DoDragDrop(sender, DragDropEffects.Copy)
+    End Sub
+
+    Private Sub list_DragEnter(sender As Object, e As DragEventArgs) Handles listLocal.DragEnter, listServer.DragEnter, listLocal.DragOver, listServer.DragOver
+        Dim source As Object = e.Data.GetData(GetType(ListView))
+        If CurrentlyConnected() AndAlso Not TransferInProgress AndAlso ((sender Is listServer AndAlso (source Is listLocal OrElse e.Data.GetDataPresent(DataFormats.FileDrop))) OrElse (sender Is listLocal AndAlso source Is listServer)) Then
+            e.Effect = DragDropEffects.Copy
+        Else
+            e.Effect = DragDropEffects.None
+        End If
     End Sub
 
 

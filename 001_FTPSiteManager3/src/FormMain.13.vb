@@ -20,20 +20,122 @@ Partial Public Class FormMain
         IMG_CONNECTION = 4
     End Enum
 
-    Private Enum LMFTP_SELECTION_TYPE As Integer
-        NONE = 0
-        SINGLE_FILE = 1
-        SINGLE_DIR = 2
-        MULTIPLE_FILE = 3
-        MULTIPLE_DIR = 4
-        MULTIPLE_FILE_AND_DIR = 5
-    End Enum
-
     Public Delegate Sub RefreshProgressBarValueDelegate(ByVal progressBarObject As System.Windows.Forms.ProgressBar)
     Public Delegate Sub SetLabelTextDelegate(ByVal LabelObject As System.Windows.Forms.Label, ByVal Value As String)
     Public Delegate Sub SetProgressBarValueDelegate(ByVal progressBarObject As System.Windows.Forms.ProgressBar, ByVal value As Integer)
 
-    Private Async Sub TimerRemoteDrop_Tick(ByVal sender As Object, ByVal e As System.EventArgs)
+    ''' <summary>
+    ''' Sets a label from any thread; Invoke blocks the caller until the label's thread has set it.
+    ''' </summary>
+    Public Sub SetLabelText(ByVal LabelObject As System.Windows.Forms.Label, ByVal Value As String)
+        If LabelObject.InvokeRequired() Then
+            Dim d As New SetLabelTextDelegate(AddressOf SetLabelText)
+            LabelObject.Invoke(d, New Object() {LabelObject, Value})
+        Else
+            LabelObject.Text = Value
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Progress of the file on transfer slot key (0 to 9), raised on the transfer threads. The
+    ''' batch totals are kept on every call; the progress window is updated at most every 500 ms,
+    ''' through BeginInvoke so that a transfer thread never waits for the window.
+    ''' </summary>
+    Public Sub FileTransfer(ByVal key As Integer, ByVal e As LMFileTransferStatusEventArgs)
+        Dim name As String = e.RemoteFileName
+        Dim previous As Long = 0
+        Dim tick As Long = GetTickCount()
+        Dim update As Boolean
+        Dim total As Long
+        Dim speed As Long = 0
+        Dim slots As Integer
+
+        _totalTransferedLock.WaitOne()
+        ' statuses holds the bytes already counted for each file; a count lower than the last one
+        ' is a new file of the same name.
+        If statuses.TryGetValue(name, previous) AndAlso previous > e.BytesTransferred Then previous = 0
+        statuses(name) = e.BytesTransferred
+        m_totalTransfered += e.BytesTransferred - previous
+        total = m_totalTransfered
+        update = tick - m_lastUpdate >= 500 OrElse e.BytesTransferred = e.BytesTotal
+        If update Then m_lastUpdate = tick
+        _totalTransferedLock.ReleaseMutex()
+
+        SyncLock _speeds
+            _speeds(key) = e.BytesPerSecond
+            For Each s As Long In _speeds.Values
+                speed += s
+            Next
+            slots = _speeds.Count
+        End SyncLock
+        ' The window has no handle once its dialog has ended (after an abort).
+        If Not update OrElse Not m_frmProgress.IsHandleCreated Then Exit Sub
+
+        ' _avgSpeed keeps the last ten (time, total bytes) samples; the speed over them stands in
+        ' when the protocol reports none (SFTP).
+        SyncLock _avgSpeed
+            _avgSpeed.Add(New Long() {tick, total})
+            If _avgSpeed.Count > 10 Then _avgSpeed.Remove(1)
+            Dim first As Long() = _avgSpeed(1)
+            If speed = 0 AndAlso tick > first(0) Then speed = (total - first(1)) * 1000 \ (tick - first(0))
+        End SyncLock
+
+        Dim avg As Long = total * 1000 \ Math.Max(1, tick - m_transferStart)
+        Dim slotSpeed As Long = If(e.BytesPerSecond > 0, e.BytesPerSecond, speed \ Math.Max(1, slots))
+        Dim currentText As String = FormatBigNum(CLng(e.BytesTransferred / 1024 + 0.5)) & " / " & FormatBigNum(CLng(e.BytesTotal / 1024 + 0.5)) & " " & ResMan.GetString("KB")
+        Dim allText As String = FormatBigNum(CLng(total / 1024 + 0.5)) & " / " & FormatBigNum(CLng(m_totalSize / 1024 + 0.5)) & " " & ResMan.GetString("KB")
+        Dim currentTime As String = TimeText(If(slotSpeed > 0, (e.BytesTotal - e.BytesTransferred) \ slotSpeed, 0))
+        Dim allTime As String = TimeText(If(speed > 0, Math.Max(0, m_totalSize - total) \ speed, 0))
+        Dim percent As Integer = CInt(Math.Max(0, Math.Min(100, e.BytesPercent)))
+        Dim allPercent As Integer = If(m_totalSize > 0, CInt(Math.Min(100, total * 100 \ m_totalSize)), 0)
+
+        m_frmProgress.BeginInvoke(New Action(Sub()
+                                                 ' A late update must not overwrite the finished state.
+                                                 If m_frmProgress.TransferComplete Then Exit Sub
+                                                 m_frmProgress.lblFilename.Text = name
+                                                 m_frmProgress.lblCurrentBytes.Text = currentText
+                                                 m_frmProgress.lblCurrentTime.Text = currentTime
+                                                 m_frmProgress.lblCurrentSpeed.Text = FormatBigNum(CLng(slotSpeed / 1024 + 0.5)) & " " & ResMan.GetString("KBS")
+                                                 m_frmProgress.lblAvgSpeed.Text = FormatBigNum(CLng(avg / 1024 + 0.5)) & " " & ResMan.GetString("KBS")
+                                                 m_frmProgress.lblAllBytes.Text = allText
+                                                 m_frmProgress.lblAllTime.Text = allTime
+                                                 m_frmProgress.pbCurrent.Value = percent
+                                                 m_frmProgress.pbAll.Value = allPercent
+                                                 ' The file's row: the remote name may be a rename or
+                                                 ' carry no folder (SFTP), so last parts are compared.
+                                                 Dim shortName As String = name.Substring(name.Replace("\", "/").LastIndexOf("/") + 1)
+                                                 For Each de As DirEntry In colFilestoTransfer
+                                                     Dim target As String = If(renames.ContainsKey(de.filename), renames(de.filename), de.filename).Replace("\", "/")
+                                                     If target.Substring(target.LastIndexOf("/") + 1) = shortName OrElse de.filename.Replace("\", "/").EndsWith("/" & shortName) OrElse de.filename = shortName Then
+                                                         m_frmProgress.updateProgressBar(CShort(percent), de.filename)
+                                                         Exit For
+                                                     End If
+                                                 Next
+                                             End Sub))
+    End Sub
+
+    ''' <summary>
+    ''' Seconds as "h Hours  m Minutes  s Seconds", as the progress window writes them.
+    ''' </summary>
+    Private Function TimeText(ByVal seconds As Long) As String
+        Return (seconds \ 3600) & " " & ResMan.GetString("Hours") & "  " & (seconds \ 60 Mod 60) & " " & ResMan.GetString("Minutes") & "  " & (seconds Mod 60) & " " & ResMan.GetString("Seconds")
+    End Function
+
+    ''' <summary>
+    ''' One more file of the batch is done; called on the transfer threads. Shows "n / total (p%)".
+    ''' </summary>
+    Public Sub FileTransfered()
+        Dim n As UInt32
+        _nbTransferedLock.WaitOne()
+        m_nbTransfered += 1UI
+        n = m_nbTransfered
+        _nbTransferedLock.ReleaseMutex()
+
+        Dim text As String = n & " / " & m_nbTotalFiles & " (" & If(m_nbTotalFiles > 0, n * 100UI \ m_nbTotalFiles, 100UI) & "%)"
+        If m_frmProgress.IsHandleCreated Then m_frmProgress.BeginInvoke(New SetLabelTextDelegate(AddressOf SetLabelText), m_frmProgress.lblAllFiles, text)
+    End Sub
+
+    Private Async Sub TimerRemoteDrop_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles TimerRemoteDrop.Tick
         ' The timer is switched off before the upload starts so that one drop uploads once; a tick
         ' during the awaited upload would otherwise start a second run.
         TimerRemoteDrop.Enabled = False
@@ -88,9 +190,9 @@ Partial Public Class FormMain
 
             ' The connection count is applied on a worker thread without waiting, so the settings
             ' are saved and the dialog is disposed before it finishes.
-            Task.Run(Async Sub()
+            Task.Run(Async Function()
                          Await multiXceed.SetConnectionAmount(CInt(g_ftpConfig.nbTransferString))
-                     End Sub)
+                     End Function)
 
             g_ftpConfig.Save()
 
@@ -136,9 +238,9 @@ Partial Public Class FormMain
                 Exit Function
             Else
 
-                Task.Run(Async Sub()
+                Task.Run(Async Function()
                              Await multiXceed.SetConnectionAmount(CInt(g_ftpConfig.nbTransferString))
-                         End Sub)
+                         End Function)
             End If
 
             ' The connection is kept only after Connect succeeds, so a failed attempt leaves

@@ -58,6 +58,28 @@ Partial Public Class FormMain
             FtpOperationInProgress = False
         End Try
     End Sub
+
+    ''' <summary>
+    ''' Deletes, in the selected remote items, the files older than the date and time picked in
+    ''' FormOlderThan; DeleteFiles compares the listed dates as text, so the same format is used.
+    ''' </summary>
+    Private Sub advancedDelete()
+        If RemoteSelection() = LMFTP_SELECTION_TYPE.NONE Then
+            MsgBox(ResMan.GetString("OneOrMoreItemRequired"), MsgBoxStyle.Exclamation)
+            Exit Sub
+        End If
+
+        Dim frm As New FormOlderThan(Me)
+        frm.ShowDialog()
+        If frm.blnOkPressed Then
+            DeleteRemoteFiles(Format(frm.dtDate.Value.Date + frm.dtTime.Value.TimeOfDay, "yyyy-MM-dd HH:mm:ss"))
+        End If
+        frm.Dispose()
+    End Sub
+
+    Private Sub AdvandcedDelete_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AdvandcedDelete.Click
+        advancedDelete()
+    End Sub
 #End Region
 
     Public Sub SetRemoteFiles(files As List(Of LMRemoteFile))
@@ -347,7 +369,7 @@ Partial Public Class FormMain
 #Region "Connect/disconnect"
     Private Sub Disconnect(confirm As Boolean, Optional force As Boolean = False)
         If (Not force AndAlso TransferInProgress) Then
-            MsgBox(ResMan.GetString("FtpOperationInProgress"), vbExclamation, "")
+            MsgBox(ResMan.GetString("FtpOperationInProgess"), vbExclamation, "")
             Exit Sub
         End If
 
@@ -371,6 +393,23 @@ Partial Public Class FormMain
             RefreshRemoteFiles()
             CheckControlContext()
             currentProject = ""
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Closing the main window closes the connection. A transfer still running is aborted first,
+    ''' if the user agrees; otherwise the window stays open.
+    ''' </summary>
+    Private Sub FormMain_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
+        If TransferInProgress Then
+            If MsgBox(ResMan.GetString("AbortBeforeDisconnect"), MsgBoxStyle.Question Or MsgBoxStyle.YesNo, "") <> MsgBoxResult.Yes Then
+                e.Cancel = True
+                Exit Sub
+            End If
+            AbortFtpOperation(False)
+        End If
+        If CurrentlyConnected() Then
+            Disconnect(False, True)
         End If
     End Sub
 #End Region
@@ -672,7 +711,7 @@ Partial Public Class FormMain
         listLocal.SelectedItems.Item(0).BeginEdit()
     End Sub
 
-    Private Sub contextualBoutonRenameLocal_Click(sender As Object, e As EventArgs)
+    Private Sub contextualBoutonRenameLocal_Click(sender As Object, e As EventArgs) Handles contextualBoutonRenameLocal.Click
         renameLocal()
     End Sub
 #End Region

@@ -215,7 +215,7 @@ Partial Public Class FormMain
         RefreshLocalFiles()
         GiveLocalFocus()
     End Sub
-    Private Sub contextualBoutonDeleteLocal_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub contextualBoutonDeleteLocal_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles contextualBoutonDeleteLocal.Click
         DeleteLocal()
     End Sub
 
@@ -458,7 +458,7 @@ Partial Public Class FormMain
         li.Selected = True
         listServer.Focus()
     End Sub
-    Private Sub contextualBoutonRefreshServer_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub contextualBoutonRefreshServer_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles contextualBoutonRefreshServer.Click
         Try
             RefreshRemoteFiles()
         Catch
@@ -478,7 +478,7 @@ Partial Public Class FormMain
 
     End Sub
 
-    Private Sub contextualBoutonRenameServer_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub contextualBoutonRenameServer_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles contextualBoutonRenameServer.Click
         RenameServer()
     End Sub
 
@@ -502,7 +502,7 @@ Partial Public Class FormMain
         End If
     End Sub
 
-    Private Sub contextualBoutonDeleteServer_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub contextualBoutonDeleteServer_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles contextualBoutonDeleteServer.Click
         DeleteServer()
     End Sub
 
@@ -571,7 +571,7 @@ Partial Public Class FormMain
         li.BeginEdit()
 
     End Sub
-    Private Sub contextualBoutonCreateNewFolderServer_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub contextualBoutonCreateNewFolderServer_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles contextualBoutonCreateNewFolderServer.Click
         newFolderServer()
     End Sub
     Private Function GetServerSelection() As Collection

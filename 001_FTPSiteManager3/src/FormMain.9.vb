@@ -292,7 +292,7 @@ Partial Public Class FormMain
 
     End Sub
 
-    Private Sub contextualBoutonRefreshLocal_Click_1(sender As Object, e As EventArgs)
+    Private Sub contextualBoutonRefreshLocal_Click_1(sender As Object, e As EventArgs) Handles contextualBoutonRefreshLocal.Click
         RefreshLocalFiles()
 
     End Sub

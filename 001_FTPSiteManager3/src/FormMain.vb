@@ -62,23 +62,23 @@ Partial Public Class FormMain
 #Region " Control members "
     Dim relativeLocalPath As String
     Dim direc As String
-    Dim permanentDisplayNames() As String
-    Private localSorter As DirEntryComparer
+    Dim permanentDisplayNames(2) As String
+    Private localSorter As New DirEntryComparer
     ''' <summary>
     ''' Visual Basic Collection indexes start at 1, not 0, and its string keys compare
     ''' case-insensitively. Adding a key that already exists throws ArgumentException.
     ''' </summary>
-    Private colFilestoTransfer As Collection
-    Private colExtensions As Collection
-    Dim imgIconsSmall As System.Windows.Forms.ImageList
-    Dim imgIconsLarge As System.Windows.Forms.ImageList
-    Dim m_util As CLMSystem
-    Private TimerRemoteDropColde As Collection
+    Private colFilestoTransfer As New Collection
+    Private colExtensions As New Collection
+    Dim imgIconsSmall As New System.Windows.Forms.ImageList
+    Dim imgIconsLarge As New System.Windows.Forms.ImageList
+    Dim m_util As New CLMSystem
+    Private TimerRemoteDropColde As New Collection
     Dim local_mdown As Boolean
     Dim remote_mdown As Boolean
     Dim compareBool As Boolean
 
-    Dim remoteSorter As DirEntryComparer
+    Dim remoteSorter As New DirEntryComparer
     Dim m_currentlySkipping As Boolean
 #End Region
 
@@ -106,13 +106,13 @@ Partial Public Class FormMain
     Dim m_nbTotalFiles As UInt32
     Dim m_nbTransfered As UInt32
     Dim nbrTransfer As String
-    Dim DriveDirectory As String()
+    Dim DriveDirectory(25) As String
     Dim search As Boolean
     ''' <summary>
     ''' A non-generic Stack returns Object, so popped folders need a cast. Pop and Peek throw
     ''' InvalidOperationException on an empty stack, so check Count first.
     ''' </summary>
-    Private ReadOnly _lastFolder As Stack
+    Private ReadOnly _lastFolder As New Stack
     Dim _backed As Boolean
     Private execServer As Boolean
     Private executeDE As DirEntry
@@ -121,32 +121,32 @@ Partial Public Class FormMain
     ''' entries. The indexer throws KeyNotFoundException for an absent key, while TryGetValue does
     ''' not.
     ''' </summary>
-    Private renames As Dictionary(Of String, String)
+    Private renames As New Dictionary(Of String, String)
 #End Region
     ''' <summary>
     ''' Same comparer rule as renames: keys that differ only in case are distinct.
     ''' </summary>
-    Private statuses As Dictionary(Of String, Long)
+    Private statuses As New Dictionary(Of String, Long)
     ''' <summary>
     ''' A Mutex is owned by the thread that waited on it and must be released on that same thread,
     ''' otherwise ReleaseMutex throws. Being ReadOnly, it can only be assigned in its declaration or
     ''' in a constructor.
     ''' </summary>
-    Private ReadOnly _nbTransferedLock As Mutex
+    Private ReadOnly _nbTransferedLock As New Mutex
     ''' <summary>
     ''' Dictionary allows several readers at once but no write alongside any other access. Updates
     ''' coming from transfer threads therefore need a lock.
     ''' </summary>
-    Private ReadOnly _speeds As Dictionary(Of Int32, Int64)
-    Private ReadOnly _avgSpeed As Collection
+    Private ReadOnly _speeds As New Dictionary(Of Int32, Int64)
+    Private ReadOnly _avgSpeed As New Collection
     ''' <summary>
     ''' Same ownership rule as the other Mutex: acquire and release on one thread.
     ''' </summary>
-    Private ReadOnly _totalTransferedLock As Threading.Mutex
+    Private ReadOnly _totalTransferedLock As New Threading.Mutex
     ''' <summary>
     ''' Same Stack rules as the local history: cast on Pop, and check Count before popping.
     ''' </summary>
-    Private ReadOnly _lastServerFolder As Stack
+    Private ReadOnly _lastServerFolder As New Stack
     Dim currentProject As String
 
 #Region " Controls "

@@ -99,7 +99,7 @@ Public Module Globals
             ' CInt throws on a legacy entry with no Port, PassiveMode or UseFirewall. That ends
             ' the conversion before the count is written.
             currentHost.SetValue("port", CInt(GetSetting("DALSATIX FTP Site Manager", "Connections\Connection" & CStr(i), "Port", "")))
-            currentHost.SetValue("type", CInt(ConnectionType.LEGACY_FTP))
+            currentHost.SetValue("type", CInt(ConnectionType.CUSTOM))
             currentHost.SetValue("username", GetSetting("DALSATIX FTP Site Manager", "Connections\Connection" & CStr(i), "Username", ""))
 
             currentHost.SetValue("localDir", GetSetting("DALSATIX FTP Site Manager", "Connections\Connection" & CStr(i), "LocalDir", ""))
@@ -149,9 +149,9 @@ Public Module Globals
             newHost.defaultFolder = CStr(currentKey.GetValue("defaultFolder", "public_html"))
             newHost.domain = CStr(currentKey.GetValue("domain", ""))
             newHost.type = GetValue(currentKey, "type", ConnectionType.CUSTOM)
-            ' An entry with no stored authType gets Password when its port is 22, and Default
+            ' An entry with no stored authType gets SFTP when its port is 22, and NONE (plain FTP)
             ' otherwise.
-            newHost.authType = GetValue(currentKey, "authType", If(newHost.port = 22, AuthenticationType.Password, AuthenticationType.Default))
+            newHost.authType = GetValue(currentKey, "authType", If(newHost.port = 22, AuthenticationType.SFTP, AuthenticationType.NONE))
 
             Dim insertPos As Integer
             ' Finds the first entry whose uppercased name sorts after the new one, so the list
