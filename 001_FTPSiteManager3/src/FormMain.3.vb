@@ -292,7 +292,7 @@ Partial Public Class FormMain
                 Exit Sub
 
                 'True si double-cliqué sur un lecteur (A:, C:, etc...)
-            Case "\" 'Rien à faire, géré par shell
+            Case "\", "/" 'Rien à faire, géré par shell
 
                 'Pour tout autre lecteur, on vérifie qu'il est actif
             Case Else

@@ -246,9 +246,9 @@ Partial Public Class FormMain
         If Not local Then
             ClearTransferData()
 
-            ' Remote files are queued for download into the InternetCache folder under their own
-            ' name. fullpath is redirected there.
-            file_full = Environment.GetFolderPath(Environment.SpecialFolder.InternetCache) & "\" & de.filename
+            ' Remote files are queued for download into the temporary folder under their own name.
+            ' fullpath is redirected there.
+            file_full = IO.Path.GetTempPath() & de.filename
             de.fullpath = file_full
 
             colFilestoTransfer.Clear()

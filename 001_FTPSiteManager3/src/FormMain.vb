@@ -24,16 +24,49 @@ Partial Public Class FormMain
     ''' <summary>
     ''' Permet de verifier l'appui sur une touche du clavier
     ''' </summary>
-    <DllImport("user32.dll")> _
     Private Shared Function GetAsyncKeyState(vkey As System.Windows.Forms.Keys) As Short
+        ' As user32 reports it: bit 15 set while the key is down. Modifiers come from ModifierKeys,
+        ' other keys from the key messages KeyStateFilter has seen.
+        If m_keyFilter Is Nothing Then
+            m_keyFilter = New KeyStateFilter
+            Application.AddMessageFilter(m_keyFilter)
+        End If
+        Dim down As Boolean
+        Select Case vkey
+            Case Keys.ControlKey : down = (Control.ModifierKeys And Keys.Control) <> 0
+            Case Keys.ShiftKey : down = (Control.ModifierKeys And Keys.Shift) <> 0
+            Case Keys.Menu : down = (Control.ModifierKeys And Keys.Alt) <> 0
+            Case Else : down = m_keyFilter.m_down.Contains(vkey)
+        End Select
+        Return If(down, Short.MinValue, 0S)
     End Function
+
+    Private Shared m_keyFilter As KeyStateFilter
+
+    Private Class KeyStateFilter
+        Implements IMessageFilter
+        Public m_down As New HashSet(Of Keys)
+
+        Public Function PreFilterMessage(ByRef m As Message) As Boolean Implements IMessageFilter.PreFilterMessage
+            ' WM_KEYDOWN, WM_SYSKEYDOWN, WM_KEYUP and WM_SYSKEYUP carry the virtual key in WParam.
+            Dim key As Keys = CType(m.WParam.ToInt64() And &HFFFF, Keys)
+            Select Case m.Msg
+                Case &H100, &H104 : m_down.Add(key)
+                Case &H101, &H105 : m_down.Remove(key)
+            End Select
+            Return False
+        End Function
+    End Class
 
     ''' <summary>
     ''' Returns nonzero only when Windows actually brought the window forward. Windows may refuse a
     ''' process that is not in the foreground, so zero is a normal outcome.
     ''' </summary>
-    <DllImport("user32", EntryPoint:="SetForegroundWindow")> _
     Public Shared Function SetForegroundWindow(hwnd As IntPtr) As Integer
+        Dim frm As Form = TryCast(Control.FromHandle(hwnd), Form)
+        If frm Is Nothing Then Return 0
+        frm.Activate()
+        Return 1
     End Function
 
     ''' <summary>
@@ -42,13 +75,70 @@ Partial Public Class FormMain
     ''' result is the number of characters copied without the terminating null, so trim the buffer
     ''' to that length.
     ''' </summary>
-    Private Declare Unicode Function GetPrivateProfileString Lib "kernel32" Alias "GetPrivateProfileStringW" (ByVal lpApplicationName As String, ByVal lpKeyName As String, ByVal lpDefault As String, ByVal lpReturnedString As String, ByVal nSize As Integer, ByVal lpFileName As String) As Integer
+    Private Shared Function GetPrivateProfileString(ByVal lpApplicationName As String, ByVal lpKeyName As String, ByVal lpDefault As String, ByRef lpReturnedString As String, ByVal nSize As Integer, ByVal lpFileName As String) As Integer
+        Dim value As String = lpDefault
+        Dim inSection As Boolean = False
+        If IO.File.Exists(lpFileName) Then
+            For Each line As String In IO.File.ReadAllLines(lpFileName)
+                line = line.Trim()
+                If line.StartsWith("[") Then
+                    inSection = String.Equals(line.Trim("["c, "]"c).Trim(), lpApplicationName, StringComparison.OrdinalIgnoreCase)
+                ElseIf inSection AndAlso line.Contains("=") AndAlso String.Equals(line.Substring(0, line.IndexOf("=")).Trim(), lpKeyName, StringComparison.OrdinalIgnoreCase) Then
+                    value = line.Substring(line.IndexOf("=") + 1).Trim()
+                    ' A value in matching quotes is returned without them.
+                    If value.Length > 1 AndAlso (value(0) = """"c OrElse value(0) = "'"c) AndAlso value(value.Length - 1) = value(0) Then value = value.Substring(1, value.Length - 2)
+                    Exit For
+                End If
+            Next
+        End If
+        ' Copied into the caller's buffer with a terminating null, cut to fit nSize characters.
+        If value Is Nothing Then value = ""
+        If value.Length > nSize - 1 Then value = value.Substring(0, Math.Max(nSize - 1, 0))
+        lpReturnedString = (value & vbNullChar).PadRight(nSize)
+        Return value.Length
+    End Function
 
     ''' <summary>
     ''' Passing Nothing as lpKeyName removes the whole section, and passing Nothing as lpString
     ''' removes just that key. A zero result means the write failed.
     ''' </summary>
-    Private Declare Unicode Function WritePrivateProfileString Lib "kernel32" Alias "WritePrivateProfileStringW" (ByVal lpApplicationName As String, ByVal lpKeyName As String, ByVal lpString As String, ByVal lpFileName As String) As Integer
+    Private Shared Function WritePrivateProfileString(ByVal lpApplicationName As String, ByVal lpKeyName As String, ByVal lpString As String, ByVal lpFileName As String) As Integer
+        Try
+            Dim lines As New List(Of String)
+            If IO.File.Exists(lpFileName) Then lines.AddRange(IO.File.ReadAllLines(lpFileName))
+            Dim sectionStart As Integer = -1, sectionEnd As Integer = lines.Count, keyLine As Integer = -1
+            For i As Integer = 0 To lines.Count - 1
+                Dim line As String = lines(i).Trim()
+                If line.StartsWith("[") Then
+                    If sectionStart >= 0 Then sectionEnd = i : Exit For
+                    If String.Equals(line.Trim("["c, "]"c).Trim(), lpApplicationName, StringComparison.OrdinalIgnoreCase) Then sectionStart = i
+                ElseIf sectionStart >= 0 AndAlso lpKeyName IsNot Nothing AndAlso line.Contains("=") AndAlso String.Equals(line.Substring(0, line.IndexOf("=")).Trim(), lpKeyName, StringComparison.OrdinalIgnoreCase) Then
+                    keyLine = i
+                End If
+            Next
+            If lpKeyName Is Nothing Then
+                If sectionStart >= 0 Then lines.RemoveRange(sectionStart, sectionEnd - sectionStart)
+            ElseIf lpString Is Nothing Then
+                If keyLine >= 0 Then lines.RemoveAt(keyLine)
+            ElseIf keyLine >= 0 Then
+                lines(keyLine) = lpKeyName & "=" & lpString
+            ElseIf sectionStart >= 0 Then
+                ' After the section's last non-blank line.
+                Dim at As Integer = sectionEnd
+                While at > sectionStart + 1 AndAlso lines(at - 1).Trim() = ""
+                    at -= 1
+                End While
+                lines.Insert(at, lpKeyName & "=" & lpString)
+            Else
+                lines.Add("[" & lpApplicationName & "]")
+                lines.Add(lpKeyName & "=" & lpString)
+            End If
+            IO.File.WriteAllLines(lpFileName, lines)
+            Return 1
+        Catch
+            Return 0
+        End Try
+    End Function
 #End Region
 
 #Region " Components "

@@ -8,7 +8,9 @@ Public Class FormRegLogin
     Public commDone As Boolean = False
     Private m_ResMan As Resources.ResourceManager = New Resources.ResourceManager("FTPSiteManager3.strings", Me.GetType().Assembly)
 
-    Private Declare Function GetTickCount Lib "Kernel32" () As Integer
+    Private Function GetTickCount() As Integer
+        Return Environment.TickCount
+    End Function
 
 Private Sub ButOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButOK.Click
     Dim squery As String

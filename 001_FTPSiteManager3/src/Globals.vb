@@ -30,7 +30,9 @@ Public Module Globals
     End Structure
 
     Public g_ftpConfig As FtpConfig
-    Public Declare Function GetTickCount Lib "Kernel32" () As Integer
+    Public Function GetTickCount() As Integer
+        Return Environment.TickCount
+    End Function
     Public g_connections As New Collection
     ''' <summary>
     ''' One shared instance. Each Encrypt and Decrypt call passes its own key string, and a value

@@ -60,7 +60,7 @@ Public Class LMSystemCombo
             Return directory
         Else
             Try
-                If Mid(directory, Len(directory), 1) <> "\" Then
+                If Mid(directory, Len(directory), 1) <> "\" And directory <> "/" Then
                     directory = directory & "\"
                 End If
 
@@ -122,7 +122,7 @@ Public Class LMSystemCombo
             Case Else
                 Dim tmpStr As String
                 tmpStr = Mid(CurrentDir, 1, Len(CurrentDir) - 1)
-                tmpStr = Mid(tmpStr, 1, InStrRev(tmpStr, "\"))
+                tmpStr = Mid(tmpStr, 1, Math.Max(InStrRev(tmpStr, "\"), InStrRev(tmpStr, "/")))
                 Me.CurrentDir = tmpStr
         End Select
     End Sub
@@ -194,12 +194,12 @@ Public Class LMSystemCombo
 
         Try
             myDrivesPath = CType(Microsoft.Win32.Registry.LocalMachine.OpenSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion\Explorer\Shell Folders", False).GetValue("Common Desktop") + "\", String)
+            ' A new pattern restarts the enumeration, this time over the all-users desktop. Without
+            ' one (Mono has none), strEntry stays "" and the loop below is skipped.
+            strEntry = Dir(myDrivesPath & "*.*", FileAttribute.Directory)
         Catch
-            MsgBox("TODO")
         End Try
 
-        ' A new pattern restarts the enumeration, this time over the all-users desktop.
-        strEntry = Dir(myDrivesPath & "*.*", FileAttribute.Directory)
         Dim driveIndex As Int32
         While strEntry <> ""
             Try
@@ -277,14 +277,14 @@ Public Class LMSystemCombo
 
             ' In VB, a Nothing string equals "", so this also skips a Nothing path.
             If Me.ComboBox1.SelectedIndex = -1 And m_currentDir <> "" Then
-                ' Matches the drive root, such as "C:\", but not the root itself. "C:\a\b\" splits
-                ' to {"C:", "a", "b", ""}, the loop stops at the trailing empty part, and the
-                ' steps get levels 3 and 4.
-                If UCase(Mid(m_currentDir, 1, 3)) = strHdEntry And UCase(m_currentDir) <> strHdEntry Then
-                    Dim subpathBrdns() As String = m_currentDir.Split("\")
-                    Dim newSubDrivePath As String = FixDirBackSlash(subpathBrdns(0))
+                ' Matches the drive root, such as "C:\" or "/", but not the root itself. "C:\a\b\"
+                ' leaves "a\b\", split to {"a", "b", ""}, the loop stops at the trailing empty part,
+                ' and the steps get levels 3 and 4.
+                If UCase(Mid(m_currentDir, 1, Len(strHdEntry))) = strHdEntry And UCase(m_currentDir) <> strHdEntry Then
+                    Dim subpathBrdns() As String = m_currentDir.Substring(Len(strHdEntry)).Split("\")
+                    Dim newSubDrivePath As String = strHdEntry
 
-                    For brdnsCnt = 1 To UBound(subpathBrdns)
+                    For brdnsCnt = 0 To UBound(subpathBrdns)
                         If subpathBrdns(brdnsCnt) = "" Then
                             Exit For
                         End If
@@ -293,7 +293,7 @@ Public Class LMSystemCombo
                         driveImgIndex = GetBitmap(newSubDrivePath, strPath)
 
                         Me.ComboBox1.Items.Insert(3 + driveCnt, _
-                            New LMSystemComboItem(strPath, driveImgIndex, CType(2 + brdnsCnt, LM_ENTRY_LEVEL), newSubDrivePath))
+                            New LMSystemComboItem(strPath, driveImgIndex, CType(3 + brdnsCnt, LM_ENTRY_LEVEL), newSubDrivePath))
                         driveCnt = driveCnt + 1
                     Next
                 End If
