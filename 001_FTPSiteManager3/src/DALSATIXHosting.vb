@@ -56,7 +56,7 @@ Public Class DALSATIXHosting
                     lang = "en"
             End Select
 
-            request = WebRequest.Create("https://bridge.hosting-vendor.example/vendor/bridge/wc/getAccountWebsites/" + lang + "/" + m_serial + "/" + m_key)
+            request = WebRequest.Create(If(System.Configuration.ConfigurationManager.AppSettings("AccountWebsitesServer"), "https://bridge.hosting-vendor.example") + "/vendor/bridge/wc/getAccountWebsites/" + lang + "/" + m_serial + "/" + m_key)
             ' Value is in milliseconds, so the request gives up after 10 seconds.
             request.Timeout = 10000
 
@@ -143,7 +143,7 @@ Public Class DALSATIXHosting
             End Select
 
             ' The trial code is always sent lowercased.
-            request = WebRequest.Create("https://bridge.hosting-vendor.example/vendor/bridge/wcdemo/activatehostingtrial/" + lang + "/" + code.ToLower)
+            request = WebRequest.Create(If(System.Configuration.ConfigurationManager.AppSettings("TrialActivationServer"), "https://bridge.hosting-vendor.example") + "/vendor/bridge/wcdemo/activatehostingtrial/" + lang + "/" + code.ToLower)
             request.Timeout = 10000
 
             ' Get the response.

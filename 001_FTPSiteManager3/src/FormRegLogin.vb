@@ -20,7 +20,7 @@ Private Sub ButOK_Click(ByVal sender As System.Object, ByVal e As System.EventAr
 
 
     'récupération du numéro de série
-    squery = "http://www.vendor.example/secure/clientlookup.asp?"
+    squery = If(System.Configuration.ConfigurationManager.AppSettings("RegistrationServer"), "http://www.vendor.example") & "/secure/clientlookup.asp?"
     squery = squery & "Serial=" & Uri.EscapeDataString(serial) & "&"
     squery = squery & "email=" & Uri.EscapeDataString(TextEmail.Text)
     webResp = ""

@@ -57,7 +57,7 @@ Public Class FormSubDomain
         sPostData = sPostData + "&info[subdomain]=" & Uri.EscapeDataString(txtSubDomain.Text)
         sPostData = sPostData + "&info[batch]=241"
 
-        Dim url As String = "http://bridge.hostingvendor.example/bridge/wcdemo/requesthostingtrial/" & language
+        Dim url As String = If(System.Configuration.ConfigurationManager.AppSettings("TrialRequestServer"), "http://bridge.hostingvendor.example") & "/bridge/wcdemo/requesthostingtrial/" & language
         Dim request As WebRequest = WebRequest.Create(url)
 
         '' passes the request through
