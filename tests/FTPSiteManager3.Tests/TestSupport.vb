@@ -1,0 +1,114 @@
+Imports System.IO
+Imports System.Threading
+
+' One program at a time: FormMain, Globals and the registry are shared by the whole process.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>
+''' The shared minimum for tests that drive the program: it is started as its exe starts it
+''' (My.Application, splash, FormMain), on an STA thread with its own message loop, and the tests
+''' reach its controls through OnUi.
+''' </summary>
+Public NotInheritable Class TestSupport
+
+    ''' <summary>
+    ''' FormMain reads FTPSiteManager3.INI beside the running exe; under the test host that is the
+    ''' host's folder, so the copy the build puts beside the tests goes there too.
+    ''' </summary>
+    Public Shared Sub PlaceIni()
+        Dim target As String = Path.Combine(Application.StartupPath, "FTPSiteManager3.INI")
+        If Not File.Exists(target) Then
+            File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "FTPSiteManager3.INI"), target)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Starts the program and returns its main window once it is shown.
+    ''' </summary>
+    Public Shared Function StartProgram(Optional timeoutMs As Integer = 60000) As FormMain
+        PlaceIni()
+        Dim failure As Exception = Nothing
+        Dim t As New Thread(Sub()
+                                Try
+                                    Global.FTPSiteManager3.My.MyProject.Application.Run(New String() {})
+                                Catch ex As Exception
+                                    failure = ex
+                                End Try
+                            End Sub)
+        t.SetApartmentState(ApartmentState.STA)
+        t.IsBackground = True
+        t.Start()
+        Dim deadline As Date = Now.AddMilliseconds(timeoutMs)
+        Do
+            Dim form As FormMain = MainWindow()
+            If form IsNot Nothing AndAlso form.IsHandleCreated AndAlso OnUi(form, Function() form.Visible) Then Return form
+            If failure IsNot Nothing Then Throw New Exception("The program did not start", failure)
+            Thread.Sleep(100)
+        Loop While Now < deadline
+        Throw New TimeoutException("The main window was not shown")
+    End Function
+
+    Public Shared Function MainWindow() As FormMain
+        Return FindForm(Of FormMain)()
+    End Function
+
+    ''' <summary>
+    ''' The first open form of the type (a dialog the program opened, say), or Nothing.
+    ''' </summary>
+    Public Shared Function FindForm(Of T As Form)() As T
+        For Each f As Form In Application.OpenForms.Cast(Of Form)().ToArray()
+            If TypeOf f Is T Then Return CType(f, T)
+        Next
+        Return Nothing
+    End Function
+
+    ''' <summary>
+    ''' Waits for a form of the type to be open and visible.
+    ''' </summary>
+    Public Shared Function WaitForForm(Of T As Form)(Optional timeoutMs As Integer = 30000) As T
+        Dim found As T = Nothing
+        If Not WaitUntil(Function()
+                             found = FindForm(Of T)()
+                             Return found IsNot Nothing AndAlso found.IsHandleCreated AndAlso OnUi(found, Function() found.Visible)
+                         End Function, timeoutMs) Then
+            Throw New TimeoutException(GetType(T).Name & " was not shown")
+        End If
+        Return found
+    End Function
+
+    ''' <summary>
+    ''' Runs f on the thread that owns the control and returns its result.
+    ''' </summary>
+    Public Shared Function OnUi(Of T)(c As Control, f As Func(Of T)) As T
+        Return CType(c.Invoke(f), T)
+    End Function
+
+    Public Shared Sub OnUi(c As Control, a As Action)
+        c.Invoke(a)
+    End Sub
+
+    ''' <summary>
+    ''' Starts a on the control's thread without waiting: for steps that open a modal dialog.
+    ''' </summary>
+    Public Shared Sub Post(c As Control, a As Action)
+        c.BeginInvoke(a)
+    End Sub
+
+    Public Shared Function WaitUntil(condition As Func(Of Boolean), Optional timeoutMs As Integer = 30000) As Boolean
+        Dim deadline As Date = Now.AddMilliseconds(timeoutMs)
+        Do
+            If condition() Then Return True
+            Thread.Sleep(100)
+        Loop While Now < deadline
+        Return condition()
+    End Function
+
+    ''' <summary>
+    ''' Closes the main window as its close box does and waits until it is gone.
+    ''' </summary>
+    Public Shared Sub StopProgram(form As FormMain)
+        If form Is Nothing OrElse form.IsDisposed Then Return
+        Post(form, Sub() form.Close())
+        WaitUntil(Function() MainWindow() Is Nothing, 30000)
+    End Sub
+End Class
