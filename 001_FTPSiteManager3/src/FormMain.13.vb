@@ -42,7 +42,7 @@ Partial Public Class FormMain
     ''' through BeginInvoke so that a transfer thread never waits for the window.
     ''' </summary>
     Public Sub FileTransfer(ByVal key As Integer, ByVal e As LMFileTransferStatusEventArgs)
-        Dim name As String = e.RemoteFileName
+        Dim name As String = If(e.RemoteFileName, "")
         Dim previous As Long = 0
         Dim tick As Long = GetTickCount()
         Dim update As Boolean
