@@ -112,7 +112,7 @@ Partial Public Class FormMain
             Try
                 ' This keeps the history file's folder, including its trailing backslash, and
                 ' reads lmftp.ini beside it. For example, "C:\a\b.x" becomes "C:\a\lmftp.ini".
-                Dim iniFolderPath As String = recentWCProjects.GetHistoryFile(i).Remove(recentWCProjects.GetHistoryFile(i).LastIndexOf("\", StringComparison.Ordinal) + 1) + "lmftp.ini"
+                Dim iniFolderPath As String = recentWCProjects.GetHistoryFile(i).Remove(recentWCProjects.GetHistoryFile(i).LastIndexOfAny("\/".ToCharArray()) + 1) + "lmftp.ini"
                 Dim strBuffer As String = Space(250)
                 Dim name As String = "Connection"
                 Dim key As String = "DisplayName"
@@ -132,7 +132,7 @@ Partial Public Class FormMain
         Dim nbHistoriesMC As Integer = recentWCProjects.GetNbHistoryFilesMC()
         For i = 0 To nbHistoriesMC
             Try
-                Dim iniFolderPath As String = recentWCProjects.GetHistoryFileMC(i).Remove(recentWCProjects.GetHistoryFileMC(i).LastIndexOf("\", StringComparison.Ordinal) + 1) + "lmftp.ini"
+                Dim iniFolderPath As String = recentWCProjects.GetHistoryFileMC(i).Remove(recentWCProjects.GetHistoryFileMC(i).LastIndexOfAny("\/".ToCharArray()) + 1) + "lmftp.ini"
                 Dim strBuffer As String = Space(250)
                 Dim name As String = "Connection"
                 Dim key As String = "DisplayName"

@@ -484,7 +484,7 @@ Partial Public Class FormMain
 
         ' Keeps the project folder with its trailing backslash so file names can be appended
         ' directly. For example, "C:\Sites\A\site.xsc" becomes "C:\Sites\A\".
-        Dim str As String = currentItem.Tag.ToString.Remove(currentItem.Tag.ToString.LastIndexOf("\", System.StringComparison.Ordinal) + 1)
+        Dim str As String = currentItem.Tag.ToString.Remove(currentItem.Tag.ToString.LastIndexOfAny("\/".ToCharArray()) + 1)
         currentProject = str
         Dim strFichini As String = str & "lmftp.ini"
         Dim strValeur As String = Space(250)

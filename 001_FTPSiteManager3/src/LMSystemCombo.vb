@@ -54,8 +54,8 @@ Public Class LMSystemCombo
     Private m_iconExtractor As New LMFTPUtilWRP.CLMSystem
 
     Public Shared Function FixDirBackSlash(ByVal directory As String) As String
-        ' Virtual locations pass through. Real paths get a trailing "\" and an upper-case first
-        ' letter, so "c:\temp" becomes "C:\temp\".
+        ' Virtual locations pass through. Real paths other than the root "/" get a trailing "\" and
+        ' an upper-case first letter, so "c:\temp" becomes "C:\temp\".
         If Mid(directory, 1, 1) = "<" Then
             Return directory
         Else
