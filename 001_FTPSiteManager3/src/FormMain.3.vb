@@ -104,7 +104,7 @@ Partial Public Class FormMain
             Return index
         Else
 
-            Dim hbitmap As Integer
+            Dim hbitmap As Long
 
             'Si le type doit être crée
             If remote Then
@@ -292,7 +292,7 @@ Partial Public Class FormMain
                 Exit Sub
 
                 'True si double-cliqué sur un lecteur (A:, C:, etc...)
-            Case "\" 'Rien à faire, géré par shell
+            Case "\", "/" 'Rien à faire, géré par shell
 
                 'Pour tout autre lecteur, on vérifie qu'il est actif
             Case Else
