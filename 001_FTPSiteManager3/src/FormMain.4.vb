@@ -397,18 +397,14 @@ Partial Public Class FormMain
     End Sub
 
     ''' <summary>
-    ''' Closing the main window closes the connection. A transfer still running is aborted first,
-    ''' if the user agrees; otherwise the window stays open.
+    ''' Closing the main window closes the connection. Like Disconnect, it waits for a running
+    ''' transfer: the user is asked to abort it first, and the window stays open.
     ''' </summary>
     Private Sub FormMain_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
         If TransferInProgress Then
-            If MsgBox(ResMan.GetString("AbortBeforeDisconnect"), MsgBoxStyle.Question Or MsgBoxStyle.YesNo, "") <> MsgBoxResult.Yes Then
-                e.Cancel = True
-                Exit Sub
-            End If
-            AbortFtpOperation(False)
-        End If
-        If CurrentlyConnected() Then
+            MsgBox(ResMan.GetString("AbortBeforeDisconnect"), MsgBoxStyle.Exclamation, "")
+            e.Cancel = True
+        ElseIf CurrentlyConnected() Then
             Disconnect(False, True)
         End If
     End Sub
