@@ -201,7 +201,10 @@ Namespace Global.LMFTPUtilWRP
         Public Sub ShellExecuteA(ByVal verb As String, ByVal path As String)
             Try
                 If IsUnix Then
-                    Process.Start(New ProcessStartInfo("xdg-open", """" & path.Replace("""", "\""") & """") With {.UseShellExecute = False})
+                    ' The program joins local paths with "\"; the opener gets the path the file system
+                    ' knows (GetFullPath turns them to "/" where MONO_IOMAP maps them).
+                    Dim fullPath As String = IO.Path.GetFullPath(path)
+                    Process.Start(New ProcessStartInfo("xdg-open", """" & fullPath.Replace("""", "\""") & """") With {.UseShellExecute = False})
                 Else
                     Dim psi As New ProcessStartInfo(path) With {.UseShellExecute = True}
                     If verb <> "" Then psi.Verb = verb

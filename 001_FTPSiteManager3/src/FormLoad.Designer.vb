@@ -19,8 +19,19 @@ Partial Class FormLoad
 
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
+        Me.lblName = New System.Windows.Forms.Label
         Me.lblVersion = New System.Windows.Forms.Label
         Me.SuspendLayout()
+        '
+        'lblName
+        '
+        Me.lblName.BackColor = System.Drawing.Color.Transparent
+        Me.lblName.Font = New System.Drawing.Font(Me.Font.FontFamily, 16.0!, System.Drawing.FontStyle.Bold)
+        Me.lblName.Location = New System.Drawing.Point(10, 90)
+        Me.lblName.Name = "lblName"
+        Me.lblName.Size = New System.Drawing.Size(460, 40)
+        Me.lblName.TabIndex = 1
+        Me.lblName.TextAlign = System.Drawing.ContentAlignment.MiddleCenter
         '
         'lblVersion
         '
@@ -39,6 +50,7 @@ Partial Class FormLoad
         Me.BackgroundImageLayout = System.Windows.Forms.ImageLayout.Stretch
         Me.ClientSize = New System.Drawing.Size(480, 240)
         Me.ControlBox = False
+        Me.Controls.Add(Me.lblName)
         Me.Controls.Add(Me.lblVersion)
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.None
         Me.Name = "FormLoad"
@@ -48,5 +60,6 @@ Partial Class FormLoad
         Me.ResumeLayout(False)
 
     End Sub
+    Friend WithEvents lblName As System.Windows.Forms.Label
     Friend WithEvents lblVersion As System.Windows.Forms.Label
 End Class

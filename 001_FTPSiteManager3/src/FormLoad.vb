@@ -9,6 +9,8 @@ Public Class FormLoad
         'This call is required by the Windows Form Designer.
         InitializeComponent()
 
+        ' ResMan is set only by FormMain, which is created after the splash.
+        lblName.Text = strings.RES_APPNAME
         lblVersion.Text = Application.ProductVersion
     End Sub
 

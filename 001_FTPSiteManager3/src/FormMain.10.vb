@@ -30,7 +30,7 @@ Partial Public Class FormMain
             Me.Cursor = Cursors.WaitCursor
 
             Dim fiAppl As New FileInfo(Application.ExecutablePath)
-            Dim strNotFoundBmp As String = fiAppl.Directory.FullName & "\notfound.bmp"
+            Dim strNotFoundBmp As String = IO.Path.Combine(fiAppl.Directory.FullName, "notfound.bmp")
             Dim biPrj As Bitmap
 
             'fetch project files in selected folder, add thumbnails and project icons to imagelist

@@ -16,7 +16,7 @@ Partial Public Class FormMain
     Private Sub UpdateListViewRecent()
 
         Dim finfoApp = New IO.FileInfo(Application.ExecutablePath)
-        Dim appPath = finfoApp.Directory.FullName + "\"
+        Dim appPath = finfoApp.Directory.FullName + IO.Path.DirectorySeparatorChar
 
         ListViewRecent.Items.Clear()
         ImageListRecent.Images.Clear()
@@ -172,11 +172,11 @@ Partial Public Class FormMain
 
         Dim pageInfo As New System.IO.FileInfo(startPage)
         Dim pureName As String = Mid(pageInfo.Name, 1, Len(pageInfo.Name) - Len(pageInfo.Extension))
-        Dim thumbnailLogoBmp As String = pageInfo.DirectoryName & "\~tn_" & pureName & ".png"
+        Dim thumbnailLogoBmp As String = IO.Path.Combine(pageInfo.DirectoryName, "~tn_" & pureName & ".png")
         If System.IO.File.Exists(thumbnailLogoBmp) Then
             Return thumbnailLogoBmp
         End If
-        thumbnailLogoBmp = pageInfo.DirectoryName & "\~tn_" & pureName & ".gif"
+        thumbnailLogoBmp = IO.Path.Combine(pageInfo.DirectoryName, "~tn_" & pureName & ".gif")
         If System.IO.File.Exists(thumbnailLogoBmp) Then
             Return thumbnailLogoBmp
         End If
