@@ -131,7 +131,7 @@ Public Class TabControl
     Inherits WF.TabControl
     Implements ISupportInitialize
 
-    Private _pending As TabPage
+    Private _pending, _raised As TabPage
 
     Public Event SelectedTabPageChanged As EventHandler(Of TabPageChangedEventArgs)
 
@@ -155,10 +155,18 @@ Public Class TabControl
     Protected Overrides Sub OnControlAdded(e As WF.ControlEventArgs)
         MyBase.OnControlAdded(e)
         If e.Control Is _pending Then SelectedTabPage = _pending
+        RaiseIfChanged()
     End Sub
 
     Protected Overrides Sub OnSelectedIndexChanged(e As EventArgs)
         MyBase.OnSelectedIndexChanged(e)
+        RaiseIfChanged()
+    End Sub
+
+    ''' <summary>SelectedTabPageChanged, once per real change of the selected page (also the first one).</summary>
+    Private Sub RaiseIfChanged()
+        If _pending IsNot Nothing OrElse SelectedTab Is _raised Then Return
+        _raised = TryCast(SelectedTab, TabPage)
         RaiseEvent SelectedTabPageChanged(Me, New TabPageChangedEventArgs())
     End Sub
 

@@ -67,12 +67,13 @@ Public Class Button
         Dim g = e.Graphics
         Dim box As New Rectangle(0, 0, Width - 1, Height - 1)
         Dim img = LargeImages.Find()
-        If Enabled AndAlso (Lit OrElse _hot) Then
+        Dim hot = Lit OrElse (Enabled AndAlso _hot)
+        If hot Then
             Using b As New SolidBrush(If(Lit, Color.FromArgb(255, 214, 140), Color.FromArgb(255, 240, 200)))
                 g.FillRectangle(b, box)
             End Using
         End If
-        If img Is Nothing OrElse (Enabled AndAlso (Lit OrElse _hot)) Then g.DrawRectangle(SystemPens.ControlDark, box)
+        If img Is Nothing OrElse hot Then g.DrawRectangle(SystemPens.ControlDark, box)
         Dim textBox = ClientRectangle
         Dim flags = WF.TextFormatFlags.HorizontalCenter Or WF.TextFormatFlags.VerticalCenter
         If img IsNot Nothing Then

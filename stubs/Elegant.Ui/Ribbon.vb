@@ -99,7 +99,7 @@ Public Class Ribbon
                 End Using
                 g.DrawLines(SystemPens.ControlDark, {New Point(t.Left, t.Bottom), New Point(t.Left, t.Top), New Point(t.Right, t.Top), New Point(t.Right, t.Bottom)})
             End If
-            WF.TextRenderer.DrawText(g, TabPages(i).Text, Font, t, If(TabPages(i).Enabled, ForeColor, SystemColors.GrayText), centre)
+            WF.TextRenderer.DrawText(g, TabPages(i).Text, Font, t, If(Enabled AndAlso TabPages(i).Enabled, ForeColor, SystemColors.GrayText), centre)
         Next
     End Sub
 
