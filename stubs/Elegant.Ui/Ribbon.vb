@@ -5,7 +5,7 @@ Imports System.Drawing
 Imports WF = System.Windows.Forms
 
 ''' <summary>
-''' A row of tabs (after a File button that opens the BackstageView) over the current tab page. Only the current
+''' A row of tabs (after a File button, captioned with Text, that opens the BackstageView) over the current tab page. Only the current
 ''' page is a child control.
 ''' </summary>
 Public Class Ribbon
@@ -88,7 +88,7 @@ Public Class Ribbon
         Using b As New SolidBrush(Accent)
             g.FillRectangle(b, r(0))
         End Using
-        WF.TextRenderer.DrawText(g, "File", Font, r(0), Color.White, centre)
+        WF.TextRenderer.DrawText(g, If(String.IsNullOrEmpty(Text), "File", Text), Font, r(0), Color.White, centre)
         g.DrawLine(SystemPens.ControlDark, 0, TabRowHeight - 1, Width, TabRowHeight - 1)
         g.DrawLine(SystemPens.ControlDark, 0, Height - 1, Width, Height - 1)
         For i = 0 To TabPages.Count - 1
