@@ -150,6 +150,7 @@ Public Class RibbonTabPageCollection
 
     Protected Overrides Sub InsertItem(index As Integer, item As RibbonTabPage)
         MyBase.InsertItem(index, item)
+        item.Owner = _ribbon
         AddHandler item.TextChanged, Sub() _ribbon.Invalidate()
         If _ribbon.CurrentTabPage Is Nothing Then _ribbon.CurrentTabPage = item Else _ribbon.ShowCurrent()
     End Sub
@@ -165,6 +166,18 @@ Public Class RibbonTabPage
     End Sub
 
     Public Property KeyTip As String
+    Friend Owner As Ribbon
+
+    ''' <summary>Showing a page (Visible = True) makes it the ribbon's current page.</summary>
+    Public Shadows Property Visible As Boolean
+        Get
+            Return MyBase.Visible
+        End Get
+        Set(value As Boolean)
+            MyBase.Visible = value
+            If value AndAlso Owner IsNot Nothing Then Owner.CurrentTabPage = Me
+        End Set
+    End Property
 
     Protected Overrides Sub OnLayout(e As WF.LayoutEventArgs)
         Dim x = 2
