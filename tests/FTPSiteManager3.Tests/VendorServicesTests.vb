@@ -27,32 +27,50 @@ Public Class VendorServicesTests
         GetType(FormConnection).GetMethod("FillControls", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(frm, Nothing)
     End Sub
 
+    Private Shared Sub OnOwnThread(a As Action)
+        Dim failure As Exception = Nothing
+        Dim t As New Threading.Thread(Sub()
+                                          Try
+                                              a()
+                                          Catch ex As Exception
+                                              failure = ex
+                                          End Try
+                                      End Sub)
+        t.SetApartmentState(Threading.ApartmentState.STA)
+        t.Start()
+        t.Join()
+        If failure IsNot Nothing Then Throw New Exception(failure.Message, failure)
+    End Sub
+
     <Fact>
     Public Sub WebSolutionLoginIsRefusedByTheRegistrationLookup()
-        Dim server As New DALSATIXHostingServer With {.type = ConnectionType.WEBSOLUTION}
-        Using frm As New FormConnection(server)
-            frm.Show()
-            frm.ComboBox1.SelectedIndex = 0
-            Dim pressed As Boolean = False
-            Using dlg As New ModalDialogs(Sub(f, d)
-                                              Dim login As FormRegLogin = TryCast(f, FormRegLogin)
-                                              If login Is Nothing Then Return
-                                              If Not pressed Then
-                                                  pressed = True
-                                                  login.TextSERIALNO1.Text = "ABCD"
-                                                  login.TextSERIALNO2.Text = "EFGH"
-                                                  login.TextSERIALNO3.Text = "IJKL"
-                                                  login.TextEmail.Text = "user@example.com"
-                                                  login.BeginInvoke(Sub() login.ButOK.PerformClick())
-                                              ElseIf d.Messages.Count > 0 Then
-                                                  login.BeginInvoke(Sub() login.ButCancel.PerformClick())
-                                              End If
-                                          End Sub)
-                frm.Button2.PerformClick()
-                Assert.Equal({ResMan.GetString("RES_SERIAL_EMAIL_NOTFOUND")}, dlg.Messages)
+        ' On a thread of its own, as the program's UI thread: the lookup's reply comes back through BeginGetResponse.
+        OnOwnThread(Sub()
+            Dim server As New DALSATIXHostingServer With {.type = ConnectionType.WEBSOLUTION}
+            Using frm As New FormConnection(server)
+                frm.Show()
+                frm.ComboBox1.SelectedIndex = 0
+                Dim pressed As Boolean = False
+                Using dlg As New ModalDialogs(Sub(f, d)
+                                                  Dim login As FormRegLogin = TryCast(f, FormRegLogin)
+                                                  If login Is Nothing Then Return
+                                                  If Not pressed Then
+                                                      pressed = True
+                                                      login.TextSERIALNO1.Text = "ABCD"
+                                                      login.TextSERIALNO2.Text = "EFGH"
+                                                      login.TextSERIALNO3.Text = "IJKL"
+                                                      login.TextEmail.Text = "user@example.com"
+                                                      login.BeginInvoke(Sub() login.ButOK.PerformClick())
+                                                  ElseIf d.Messages.Count > 0 Then
+                                                      login.BeginInvoke(Sub() login.ButCancel.PerformClick())
+                                                  End If
+                                              End Sub)
+                    frm.Button2.PerformClick()
+                    Assert.Equal({ResMan.GetString("RES_SERIAL_EMAIL_NOTFOUND")}, dlg.Messages)
+                End Using
+                Assert.Equal("", server.username)
             End Using
-            Assert.Equal("", server.username)
-        End Using
+                    End Sub)
     End Sub
 
     <Fact>

@@ -30,9 +30,12 @@ Public Class WindowsCallsTests
 
             ' Opened from the recent projects list, as a double click on it does.
             TestSupport.Post(frm, Sub()
-                                      frm.ListViewRecent.Items.Clear()
-                                      frm.ListViewRecent.Items.Add(name).Tag = Path.Combine(project, "site.wcp")
-                                      frm.ListViewRecent.Items(0).Selected = True
+                                      For Each list As ListView In {frm.ListViewRecent, frm.ListView1}
+                                          list.Handle.ToString()
+                                          list.Items.Clear()
+                                          list.Items.Add(name).Tag = Path.Combine(project, "site.wcp")
+                                          list.Items(0).Selected = True
+                                      Next
                                       GetType(FormMain).GetMethod("OpenProject", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(frm, Nothing)
                                   End Sub)
             Assert.True(TestSupport.WaitUntil(Function() File.ReadAllText(ini).Contains("RemoteFolder=")))
