@@ -143,20 +143,22 @@ Public Class FtpJobsTests
             Activate(frm, "a")
             Assert.Equal("/" & name & "/a", RemoteDir(frm))
             Assert.Contains("top.txt", RemoteNames(frm))
-            Assert.Contains("b", RemoteNames(frm))
-            Activate(frm, "..")
-            Assert.Equal("/" & name, RemoteDir(frm))
-
-            TestSupport.OnUi(frm, Sub()
-                                      frm.cboRemoteDir.Text = "/" & name & "/a/b"
-                                      Invoke(frm, "cboRemoteDir_SelectionChangeCommitted", frm.cboRemoteDir, EventArgs.Empty)
-                                  End Sub)
+            Activate(frm, "b")
             Assert.Equal("/" & name & "/a/b", RemoteDir(frm))
             Assert.Contains("deep.txt", RemoteNames(frm))
+            Activate(frm, "..")
+            Assert.Equal("/" & name & "/a", RemoteDir(frm))
 
-            TestSupport.OnUi(frm, Sub() Invoke(frm, "butUpDirRemoteXP1_Click", Nothing, EventArgs.Empty))
+            TestSupport.OnUi(frm, Sub()
+                                      frm.cboRemoteDir.SelectedItem = "/" & name
+                                      Invoke(frm, "cboRemoteDir_SelectionChangeCommitted", frm.cboRemoteDir, EventArgs.Empty)
+                                  End Sub)
             Assert.Equal("/" & name, RemoteDir(frm))
             Assert.Contains("a", RemoteNames(frm))
+
+            TestSupport.OnUi(frm, Sub() Invoke(frm, "butUpDirRemoteXP1_Click", Nothing, EventArgs.Empty))
+            Assert.Equal("/" & name & "/a", RemoteDir(frm))
+            Assert.Contains("b", RemoteNames(frm))
         Finally
             TestSupport.StopProgram(frm)
             Directory.Delete(Remote(name), True)
@@ -203,8 +205,9 @@ Public Class FtpJobsTests
             TestSupport.OnUi(frm, Sub() Invoke(frm, "RefreshRemoteFiles"))
             SelectRemote(frm, "renamed", "renamed.txt", "full")
             TestSupport.Post(frm, Sub() Invoke(frm, "DeleteRemoteFiles", New Object() {Nothing}))
-            Assert.True(TestSupport.WaitUntil(Function() Directory.GetFileSystemEntries(Remote(name)).Length = 0, 30000))
-            Assert.True(TestSupport.WaitUntil(Function() RemoteNames(frm).All(Function(n) n = ".."), 10000))
+            Assert.True(TestSupport.WaitUntil(Function() Directory.GetFileSystemEntries(Remote(name)).Length = 0, 30000),
+                        String.Join(",", Directory.GetFileSystemEntries(Remote(name), "*", SearchOption.AllDirectories)) & " forms: " & String.Join(",", Application.OpenForms.Cast(Of Form).Select(Function(f) f.GetType().Name & "/" & f.Text)))
+            Assert.True(TestSupport.WaitUntil(Function() RemoteNames(frm).All(Function(n) n = ".."), 10000), String.Join(",", RemoteNames(frm)))
         Finally
             TestSupport.StopProgram(frm)
             Directory.Delete(Remote(name), True)
