@@ -40,7 +40,6 @@ Public Class FormConnection
             Me.txtLocalDir.Text = m_server.localDir
             Me.txtRemoteDir.Text = m_server.remoteDir
             Me.txtUsername.Text = m_server.username
-            Me.txtPort.Text = m_server.port.ToString()
             Me.lblDomainWS.Text = m_server.domain
             Me.lblDomainDemo.Text = m_server.domain
             ' The checkbox means "disable", so it is ticked when useFirewall is 0. On save it is
@@ -78,6 +77,8 @@ Public Class FormConnection
                 Case AuthenticationType.SFTP
                     Me.cbAuthType.SelectedIndex = 5
             End Select
+            ' After the security choice, which puts that mode's default port in the box.
+            Me.txtPort.Text = m_server.port.ToString()
 
             ' A year of 1 is treated as "no creation date". Expiration shows NA, and so does the
             ' domain when it is empty.
