@@ -327,7 +327,8 @@ Public Class MultiXceedSFtp
     Public Function GetFolderContents(folderMask As String) As List(Of LMRemoteFile) Implements IMultiXceedFtp.GetFolderContents
         semaphores(0).WaitOne()
         Try
-            Return GetFolderContentsInner(folderMask)
+            ' Callers name the folder relative to the current one, as an FTP listing is.
+            Return GetFolderContentsInner(_currentFolder & "/" & folderMask)
         Catch
             Return Nothing
         Finally
