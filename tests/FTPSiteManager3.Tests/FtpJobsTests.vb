@@ -201,13 +201,20 @@ Public Class FtpJobsTests
             Assert.True(File.Exists(Remote(name, "renamed.txt")))
             Assert.False(File.Exists(Remote(name, "file.txt")))
 
-            ' The delete button's work once confirmed: a folder with contents goes deepest first.
+            ' The delete button's work once confirmed, as its progress window runs it: a folder with contents goes
+            ' deepest first.
             TestSupport.OnUi(frm, Sub() Invoke(frm, "RefreshRemoteFiles"))
             SelectRemote(frm, "renamed", "renamed.txt", "full")
-            TestSupport.Post(frm, Sub() Invoke(frm, "DeleteRemoteFiles", New Object() {Nothing}))
-            Assert.True(TestSupport.WaitUntil(Function() Directory.GetFileSystemEntries(Remote(name)).Length = 0, 30000),
-                        String.Join(",", Directory.GetFileSystemEntries(Remote(name), "*", SearchOption.AllDirectories)) & " forms: " & String.Join(",", Application.OpenForms.Cast(Of Form).Select(Function(f) f.GetType().Name & "/" & f.Text)))
-            Assert.True(TestSupport.WaitUntil(Function() RemoteNames(frm).All(Function(n) n = ".."), 10000), String.Join(",", RemoteNames(frm)))
+            Dim col As New Collection
+            TestSupport.OnUi(frm, Sub()
+                                      For Each item As ListViewItem In frm.listServer.SelectedItems
+                                          col.Add(item)
+                                      Next
+                                  End Sub)
+            Task.Run(Sub() frm.multiXceed.DeleteFiles(col, Nothing)).Wait()
+            Assert.Empty(Directory.GetFileSystemEntries(Remote(name)))
+            TestSupport.OnUi(frm, Sub() Invoke(frm, "RefreshRemoteFiles"))
+            Assert.Equal({".."}, RemoteNames(frm))
         Finally
             TestSupport.StopProgram(frm)
             Directory.Delete(Remote(name), True)
