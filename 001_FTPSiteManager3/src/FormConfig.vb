@@ -1,5 +1,5 @@
 Friend Class FormConfig
-    Inherits System.Windows.Forms.Form
+    Inherits DialogForm
     ''' <summary>
     ''' Set only by OK or Cancel. The dialog is hidden rather than closed, so this stays readable
     ''' afterwards.

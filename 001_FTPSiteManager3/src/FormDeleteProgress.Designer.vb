@@ -1,5 +1,5 @@
 Partial Class FormDeleteProgress
-    Inherits System.Windows.Forms.Form
+    Inherits DialogForm
 
     'Form overrides dispose to clean up the component list.
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)

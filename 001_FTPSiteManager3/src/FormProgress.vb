@@ -3,7 +3,7 @@ Imports LMFTPUtilWRP
 Imports Microsoft.Win32
 
 Public Class FormProgress
-    Inherits System.Windows.Forms.Form
+    Inherits DialogForm
     Private m_frmMain As FormMain
 
     Public Sub New(ByRef frmMain As FormMain)

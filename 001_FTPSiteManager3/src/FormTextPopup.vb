@@ -2,7 +2,7 @@
 ''' Both buttons hide rather than close, so canceled and the name stay readable afterwards.
 ''' </summary>
 Public Class FormTextPopup
-    Inherits System.Windows.Forms.Form
+    Inherits DialogForm
 
     Private m_frmMain As FormMain
     Public canceled As Boolean = False

@@ -1,5 +1,5 @@
 Public Class FormTransferLog
-    Inherits System.Windows.Forms.Form
+    Inherits DialogForm
 
     Private m_frmmain As FormMain
 

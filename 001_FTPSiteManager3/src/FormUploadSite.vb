@@ -7,7 +7,7 @@ Imports System.IO
 ''' Upload settings dialog; remembers folders and date between runs.
 ''' </summary>
 Public Class FormUploadSite
-    Inherits System.Windows.Forms.Form
+    Inherits DialogForm
 
     ''' <summary>
     ''' True only once the source folder passes both checks and settings are saved.
