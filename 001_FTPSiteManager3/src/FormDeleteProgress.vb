@@ -42,9 +42,8 @@ Public Class FormDeleteProgress
 
     Private Sub FormDeleteProgress_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         ' The close box never closes the dialog while it is visible; it acts as Abort and leaves
-        ' the dialog open until the delete finishes. A hidden dialog (Mono checks one that ended by
-        ' Hide) is let go, or Shown, which starts the next delete, is not raised again.
-        If e.CloseReason = CloseReason.UserClosing AndAlso Me.Visible Then
+        ' the dialog open until the delete finishes.
+        If e.CloseReason = CloseReason.UserClosing Then
             e.Cancel = True
 
             If Me.Visible Then

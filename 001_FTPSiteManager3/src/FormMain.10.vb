@@ -200,7 +200,6 @@ Partial Public Class FormMain
     Private Async Function UploadSite() As Task
         Globals.WriteInitLogMessage("    Instancing FormUploadSite", False)
         Dim fDlg As New FormUploadSite(Me)
-        AddHandler fDlg.VisibleChanged, AddressOf Dialog_VisibleChanged
 
         Globals.WriteInitLogMessage("    Checking sourcedir", False)
         If Me.currentProject IsNot Nothing Then

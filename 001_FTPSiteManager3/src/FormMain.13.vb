@@ -179,7 +179,6 @@ Partial Public Class FormMain
 
 
         Dim formCfg As FormConfig = New FormConfig(Me)
-        AddHandler formCfg.VisibleChanged, AddressOf Dialog_VisibleChanged
         formCfg.ShowDialog()
         If formCfg.blnOkPressed Then
             ' An empty box falls back to one transfer at a time.

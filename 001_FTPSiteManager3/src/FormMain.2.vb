@@ -140,9 +140,6 @@ Partial Public Class FormMain
         AddHandler ApplicationCommands.Download.Executed, AddressOf downloadServer_click
         AddHandler butUploadXP.Click, AddressOf contextualBoutonUploadLocal_Click
         AddHandler butDownloadXP.Click, AddressOf downloadServer_click
-        For Each dialog As Form In New Form() {m_frmProgress, m_frmDeleteProgress, m_frmFileAlreadyExists, m_frmTextPopup, m_frmLog}
-            AddHandler dialog.VisibleChanged, AddressOf Dialog_VisibleChanged
-        Next
         Call LoadConnections()
         Dim i As Integer
         For i = 0 To 25
@@ -159,14 +156,6 @@ Partial Public Class FormMain
         Call RefreshLocalFiles()
         Call RefreshRemoteFiles()
         Call CheckControlContext()
-    End Sub
-
-    ''' <summary>
-    ''' The program's dialogs end their ShowDialog by hiding themselves. Windows then enables the
-    ''' main window again, but Mono does so only when a dialog closes, so it is done here.
-    ''' </summary>
-    Private Sub Dialog_VisibleChanged(sender As Object, e As EventArgs)
-        If Not CType(sender, Form).Visible Then Me.Enabled = True
     End Sub
 
     Private Sub RefreshLocalFiles()

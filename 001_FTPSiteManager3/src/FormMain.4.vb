@@ -70,7 +70,6 @@ Partial Public Class FormMain
         End If
 
         Dim frm As New FormOlderThan(Me)
-        AddHandler frm.VisibleChanged, AddressOf Dialog_VisibleChanged
         frm.ShowDialog()
         If frm.blnOkPressed Then
             DeleteRemoteFiles(Format(frm.dtDate.Value.Date + frm.dtTime.Value.TimeOfDay, "yyyy-MM-dd HH:mm:ss"))

@@ -82,12 +82,10 @@ Public Class FormProgress
 
     ''' <summary>
     ''' A user close is cancelled and routed through the abort path so a running transfer is stopped
-    ''' first. Other close reasons, such as application exit, proceed, and so does the check Mono
-    ''' makes when the dialog has ended hidden: cancelling that one keeps Shown from being raised
-    ''' again, and the next batch from starting.
+    ''' first. Other close reasons, such as application exit, proceed.
     ''' </summary>
     Private Sub FormProgress_FormClosing(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
-        If e.CloseReason = CloseReason.UserClosing AndAlso Me.Visible Then
+        If e.CloseReason = CloseReason.UserClosing Then
             e.Cancel = True
             If Me.Visible = True Then
                 Me.butAbort_Click(Nothing, Nothing)
@@ -538,8 +536,9 @@ Public Class FormProgress
     Public action As Actions
     Private n As Integer
     ''' <summary>
-    ''' Shown is raised each time the dialog is shown for a batch (see FormProgress_FormClosing), and
-    ''' starts that batch. Any action other than Download or Upload runs StartExecute.
+    ''' Form.Shown is raised only the first time the form is displayed, so each instance starts one
+    ''' transfer; showing it again after a Hide does not start another. Any action other than
+    ''' Download or Upload runs StartExecute.
     ''' </summary>
     Private Async Sub FormProgress_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shown
         If action = Actions.Download Then
