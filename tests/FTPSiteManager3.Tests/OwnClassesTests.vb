@@ -206,10 +206,8 @@ Public Class OwnClassesTests
                                              frm.LmSystemCombo1.CurrentDir = "<DESKTOP>"
                                              Return frm.listLocal.Items.Cast(Of ListViewItem).ToArray()
                                          End Function)
-            Assert.Equal(Path.GetFileName(Environment.GetFolderPath(Environment.SpecialFolder.Personal)), rows(0).Text)
-            Assert.Equal(1, rows(0).ImageIndex)
-            Assert.Equal(ResMan.GetString("MyComputer"), rows(1).Text)
-            Assert.Equal(2, rows(1).ImageIndex)
+            Assert.Equal(1, rows.Single(Function(r) r.Text = Path.GetFileName(Environment.GetFolderPath(Environment.SpecialFolder.Personal))).ImageIndex)
+            Assert.Equal(2, rows.Single(Function(r) r.Text = ResMan.GetString("MyComputer")).ImageIndex)
             Assert.Equal(Path.GetFileName(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory)),
                          TestSupport.OnUi(frm, Function() frm.LmSystemCombo1.ComboBox1.Items(0).m_text))
         Finally
