@@ -41,20 +41,20 @@ Partial Class FormAbout
         Me.lblName.Font = New System.Drawing.Font(Me.Font.FontFamily, 12.0!, System.Drawing.FontStyle.Bold)
         Me.lblName.Location = New System.Drawing.Point(64, 16)
         Me.lblName.Name = "lblName"
-        Me.lblName.Size = New System.Drawing.Size(260, 24)
+        Me.lblName.Size = New System.Drawing.Size(380, 24)
         Me.lblName.TabIndex = 1
         '
         'lblVersion
         '
         Me.lblVersion.Location = New System.Drawing.Point(64, 48)
         Me.lblVersion.Name = "lblVersion"
-        Me.lblVersion.Size = New System.Drawing.Size(260, 20)
+        Me.lblVersion.Size = New System.Drawing.Size(380, 20)
         Me.lblVersion.TabIndex = 2
         '
         'butOK
         '
         Me.butOK.DialogResult = System.Windows.Forms.DialogResult.OK
-        Me.butOK.Location = New System.Drawing.Point(249, 84)
+        Me.butOK.Location = New System.Drawing.Point(369, 84)
         Me.butOK.Name = "butOK"
         Me.butOK.Size = New System.Drawing.Size(75, 23)
         Me.butOK.TabIndex = 3
@@ -65,7 +65,7 @@ Partial Class FormAbout
         Me.AcceptButton = Me.butOK
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.CancelButton = Me.butOK
-        Me.ClientSize = New System.Drawing.Size(340, 120)
+        Me.ClientSize = New System.Drawing.Size(460, 120)
         Me.Controls.Add(Me.PictureBox1)
         Me.Controls.Add(Me.lblName)
         Me.Controls.Add(Me.lblVersion)

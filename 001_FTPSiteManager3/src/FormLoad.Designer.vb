@@ -37,9 +37,9 @@ Partial Class FormLoad
         '
         Me.lblVersion.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.lblVersion.BackColor = System.Drawing.Color.Transparent
-        Me.lblVersion.Location = New System.Drawing.Point(280, 212)
+        Me.lblVersion.Location = New System.Drawing.Point(10, 212)
         Me.lblVersion.Name = "lblVersion"
-        Me.lblVersion.Size = New System.Drawing.Size(190, 20)
+        Me.lblVersion.Size = New System.Drawing.Size(460, 20)
         Me.lblVersion.TabIndex = 0
         Me.lblVersion.TextAlign = System.Drawing.ContentAlignment.MiddleRight
         '
