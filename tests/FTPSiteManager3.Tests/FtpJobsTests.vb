@@ -100,14 +100,17 @@ Public Class FtpJobsTests
     Private Shared Function Start(Optional connections As Integer = 1) As FormMain
         Dim frm As FormMain = TestSupport.StartProgram()
         g_ftpConfig.nbTransferString = CStr(connections)
+        ' Settings other runs may have saved: no disconnect prompt.
+        g_ftpConfig.confirmDisconnect = 0
         Return frm
     End Function
 
     <Fact>
     Public Sub ConnectsWithEverySecurityChoiceAndRefusesAWrongPassword()
         Dim name As String = RemoteTree("index.html")
-        Dim frm As FormMain = Start()
+        Dim frm As FormMain = Nothing
         Try
+            frm = Start()
             For Each auth In {AuthenticationType.NONE, AuthenticationType.TLS_EXPLICIT, AuthenticationType.TLS_IMPLICIT,
                               AuthenticationType.SSL_EXPLICIT, AuthenticationType.SSL_IMPLICIT}
                 Connect(frm, Site(auth, "/" & name))
@@ -135,8 +138,9 @@ Public Class FtpJobsTests
     <Fact>
     Public Sub BrowsesByEnteringGoingUpTheFolderComboAndBack()
         Dim name As String = RemoteTree("a/b/deep.txt", "a/top.txt")
-        Dim frm As FormMain = Start()
+        Dim frm As FormMain = Nothing
         Try
+            frm = Start()
             Connect(frm, Site(AuthenticationType.NONE))
             Activate(frm, name)
             Assert.Equal("/" & name, RemoteDir(frm))
@@ -168,8 +172,9 @@ Public Class FtpJobsTests
     <Fact>
     Public Sub RefreshShowsWhatChangedOnTheServer()
         Dim name As String = RemoteTree("old.txt")
-        Dim frm As FormMain = Start()
+        Dim frm As FormMain = Nothing
         Try
+            frm = Start()
             Connect(frm, Site(AuthenticationType.TLS_EXPLICIT, "/" & name))
             Assert.DoesNotContain("new.txt", RemoteNames(frm))
             File.WriteAllText(Remote(name, "new.txt"), "new")
@@ -184,8 +189,9 @@ Public Class FtpJobsTests
     <Fact>
     Public Sub CreatesRenamesAndDeletesRemoteFilesAndFolders()
         Dim name As String = RemoteTree("file.txt", "full/sub/deep.txt", "full/top.txt")
-        Dim frm As FormMain = Start()
+        Dim frm As FormMain = Nothing
         Try
+            frm = Start()
             Connect(frm, Site(AuthenticationType.NONE, "/" & name))
             TestSupport.OnUi(frm, Sub() Invoke(frm, "newFolderServer"))
             Assert.True(Directory.Exists(Remote(name, "New folder")))
@@ -229,8 +235,9 @@ Public Class FtpJobsTests
         Dim big As Byte() = Enumerable.Range(0, 3000000).Select(Function(i) CByte(i Mod 251)).ToArray()
         File.WriteAllBytes(Path.Combine(local, "up", "big.bin"), big)
         File.WriteAllText(Path.Combine(local, "up", "site", "index.html"), "<html></html>")
-        Dim frm As FormMain = Start()
+        Dim frm As FormMain = Nothing
         Try
+            frm = Start()
             Connect(frm, Site(AuthenticationType.TLS_IMPLICIT, "/" & name))
             Dim col As New Collection From {
                 New DirEntry With {.dType = DirEntryType.DET_DIRECTORY, .filename = "site", .fullpath = Path.Combine(local, "up", "site")},
@@ -260,8 +267,9 @@ Public Class FtpJobsTests
     Public Sub OpensARemoteFileByDownloadingItFirst()
         Dim name As String = RemoteTree("readme.txt")
         Dim target As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".txt")
-        Dim frm As FormMain = Start()
+        Dim frm As FormMain = Nothing
         Try
+            frm = Start()
             Connect(frm, Site(AuthenticationType.SSL_EXPLICIT, "/" & name))
             ' As StartExecute does with the entry ExecuteShellAction queued.
             Dim result As Boolean = frm.multiXceed.ExecuteFile(FileEntry("readme.txt", target)).Result
@@ -282,8 +290,9 @@ Public Class FtpJobsTests
         End Using
         Dim local As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N")) & "/"
         Directory.CreateDirectory(local)
-        Dim frm As FormMain = Start()
+        Dim frm As FormMain = Nothing
         Try
+            frm = Start()
             Connect(frm, Site(AuthenticationType.TLS_EXPLICIT, "/" & name))
             Dim col As New Collection From {FileEntry("huge.bin", Nothing), FileEntry("small.txt", Nothing)}
             Dim running As Task = Task.Run(Sub() Batch(Sub() frm.multiXceed.DownloadFiles(col, New Dictionary(Of String, String), local)))
@@ -304,8 +313,9 @@ Public Class FtpJobsTests
 
     <Fact>
     Public Sub DisconnectClosesEveryConnection()
-        Dim frm As FormMain = Start()
+        Dim frm As FormMain = Nothing
         Try
+            frm = Start()
             g_ftpConfig.nbTransferString = "3"
             Connect(frm, Site(AuthenticationType.NONE))
             Dim ftp As MultiXceedFtp = CType(frm.multiXceed, MultiXceedFtp)
@@ -325,8 +335,9 @@ Public Class FtpJobsTests
         Dim name As String = RemoteTree("one.txt")
         Dim local As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N")) & "/"
         Directory.CreateDirectory(local)
-        Dim frm As FormMain = Start()
+        Dim frm As FormMain = Nothing
         Try
+            frm = Start()
             Connect(frm, Site(AuthenticationType.NONE, "/" & name))
             Dim col As New Collection From {FileEntry("missing.txt", Nothing), FileEntry("one.txt", Nothing)}
             Batch(Sub() frm.multiXceed.DownloadFiles(col, New Dictionary(Of String, String), local))
