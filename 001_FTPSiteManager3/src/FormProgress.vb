@@ -536,9 +536,8 @@ Public Class FormProgress
     Public action As Actions
     Private n As Integer
     ''' <summary>
-    ''' Form.Shown is raised only the first time the form is displayed, so each instance starts one
-    ''' transfer; showing it again after a Hide does not start another. Any action other than
-    ''' Download or Upload runs StartExecute.
+    ''' Shown is raised each time the dialog is shown for a batch, and starts that batch. Any action
+    ''' other than Download or Upload runs StartExecute.
     ''' </summary>
     Private Async Sub FormProgress_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shown
         If action = Actions.Download Then

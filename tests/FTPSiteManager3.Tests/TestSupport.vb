@@ -27,6 +27,9 @@ Public NotInheritable Class TestSupport
     ''' </summary>
     Public Shared Function StartProgram(Optional timeoutMs As Integer = 60000) As FormMain
         PlaceIni()
+        ' A new process starts with no sites loaded and no server operation counted.
+        g_connections = New Collection
+        g_ftpOperationInProgress = 0
         Dim failure As Exception = Nothing
         Dim t As New Thread(Sub()
                                 Try
@@ -94,6 +97,33 @@ Public NotInheritable Class TestSupport
         c.BeginInvoke(a)
     End Sub
 
+    ''' <summary>
+    ''' Clicks a control as the mouse does (the ribbon's buttons have no PerformClick), without
+    ''' waiting: the click may open a modal dialog.
+    ''' </summary>
+    Public Shared Sub Click(c As Control)
+        Dim onClick As Reflection.MethodInfo = GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+        Post(c, Sub() onClick.Invoke(c, New Object() {EventArgs.Empty}))
+    End Sub
+
+    ''' <summary>
+    ''' Waits for a message box (MsgBox, MessageBox.Show), answers it and returns its text.
+    ''' </summary>
+    Public Shared Function AnswerMessageBox(answer As DialogResult, Optional timeoutMs As Integer = 30000) As String
+        Dim box As Form = Nothing
+        If Not WaitUntil(Function()
+                             box = Application.OpenForms.Cast(Of Form)().ToArray().FirstOrDefault(Function(f) f.GetType().Name = "MessageBoxForm")
+                             Return box IsNot Nothing AndAlso box.IsHandleCreated
+                         End Function, timeoutMs) Then
+            Throw New TimeoutException("No message box was shown")
+        End If
+        Dim textField As Reflection.FieldInfo = box.GetType().GetField("msgbox_text", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+        Dim text As String = If(textField Is Nothing, box.Text, CStr(textField.GetValue(box)))
+        OnUi(box, Sub() box.DialogResult = answer)
+        WaitUntil(Function() Not Application.OpenForms.Cast(Of Form)().ToArray().Contains(box), timeoutMs)
+        Return text
+    End Function
+
     Public Shared Function WaitUntil(condition As Func(Of Boolean), Optional timeoutMs As Integer = 30000) As Boolean
         Dim deadline As Date = Now.AddMilliseconds(timeoutMs)
         Do
@@ -109,6 +139,8 @@ Public NotInheritable Class TestSupport
     Public Shared Sub StopProgram(form As FormMain)
         If form Is Nothing OrElse form.IsDisposed Then Return
         Post(form, Sub() form.Close())
-        WaitUntil(Function() MainWindow() Is Nothing, 30000)
+        If Not WaitUntil(Function() MainWindow() Is Nothing, 30000) Then
+            Throw New TimeoutException("The main window did not close; open: " & String.Join(", ", Application.OpenForms.Cast(Of Form)().Select(Function(f) f.GetType().Name & If(f.Visible, "", " (hidden)"))))
+        End If
     End Sub
 End Class
