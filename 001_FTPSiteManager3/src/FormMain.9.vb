@@ -316,6 +316,15 @@ Partial Public Class FormMain
         End If
     End Sub
 
+    Private Sub list_MouseDown(sender As Object, e As MouseEventArgs) Handles listLocal.MouseDown, listServer.MouseDown
+        ' Mono starts the label edit of a clicked selected item inside its mouse-down, and ends an
+        ' edit that BeforeLabelEdit cancels with DoEvents, which handles the mouse-up too early and
+        ' makes the click throw. While the click runs the edit is left to F2 and Rename.
+        Dim list As ListView = CType(sender, ListView)
+        list.LabelEdit = False
+        list.BeginInvoke(Sub() list.LabelEdit = True)
+    End Sub
+
     Private Sub listLocal_GotFocus(sender As Object, e As EventArgs) Handles listLocal.MouseDown,
                                                                             listLocal.GotFocus
 
