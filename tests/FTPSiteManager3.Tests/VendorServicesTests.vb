@@ -37,8 +37,13 @@ Public Class VendorServicesTests
                                           End Try
                                       End Sub)
         t.SetApartmentState(Threading.ApartmentState.STA)
+        ' Mono's WindowsFormsSynchronizationContext posts to the thread that made the process's first control (an
+        ' earlier test's, not pumping now), and BeginGetResponse posts its continuation to the caller's context, so
+        ' the reply never came back. Without a context there it comes back on the thread pool.
+        WindowsFormsSynchronizationContext.AutoInstall = False
         t.Start()
         t.Join()
+        WindowsFormsSynchronizationContext.AutoInstall = True
         If failure IsNot Nothing Then Throw New Exception(failure.Message, failure)
     End Sub
 
