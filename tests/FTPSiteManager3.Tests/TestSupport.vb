@@ -22,25 +22,50 @@ Public NotInheritable Class TestSupport
         End If
     End Sub
 
+    ' Mono's WinForms posts every Await continuation (WindowsFormsSynchronizationContext) to one
+    ' control made on the first UI thread of the process, so all the programs a test run starts
+    ' run one after another on that same thread.
+    Private Shared ReadOnly runs As New Concurrent.BlockingCollection(Of Action)
+    Private Shared uiThread As Thread
+    Private Shared runCount As Integer
+
     ''' <summary>
     ''' Starts the program and returns its main window once it is shown.
     ''' </summary>
     Public Shared Function StartProgram(Optional timeoutMs As Integer = 60000) As FormMain
         PlaceIni()
-        ' A new process starts with no sites loaded and no server operation counted.
+        ' A new process starts with no sites loaded, no server operation counted and ribbon commands
+        ' that no earlier window handles.
         g_connections = New Collection
         g_ftpOperationInProgress = 0
+        ApplicationCommands.Connect = New Elegant.Ui.Command("Connect")
+        ApplicationCommands.Disconnect = New Elegant.Ui.Command("Disconnect")
+        ApplicationCommands.Upload = New Elegant.Ui.Command("Upload")
+        ApplicationCommands.Download = New Elegant.Ui.Command("Download")
+        ApplicationCommands.ServerList = New Elegant.Ui.Command("ServerList")
+        If uiThread Is Nothing Then
+            uiThread = New Thread(Sub()
+                                      For Each run As Action In runs.GetConsumingEnumerable()
+                                          run()
+                                      Next
+                                  End Sub)
+            uiThread.SetApartmentState(ApartmentState.STA)
+            uiThread.IsBackground = True
+            uiThread.Start()
+        End If
         Dim failure As Exception = Nothing
-        Dim t As New Thread(Sub()
-                                Try
-                                    Global.FTPSiteManager3.My.MyProject.Application.Run(New String() {})
-                                Catch ex As Exception
-                                    failure = ex
-                                End Try
-                            End Sub)
-        t.SetApartmentState(ApartmentState.STA)
-        t.IsBackground = True
-        t.Start()
+        runs.Add(Sub()
+                     Try
+                         ' The framework shows the splash on the thread's first run only; FormMain's
+                         ' Load closes it on every run.
+                         Dim app = Global.FTPSiteManager3.My.MyProject.Application
+                         If runCount > 0 Then app.SplashScreen = New FormLoad()
+                         runCount += 1
+                         app.Run(New String() {})
+                     Catch ex As Exception
+                         failure = ex
+                     End Try
+                 End Sub)
         Dim deadline As Date = Now.AddMilliseconds(timeoutMs)
         Do
             Dim form As FormMain = MainWindow()
@@ -140,7 +165,9 @@ Public NotInheritable Class TestSupport
         If form Is Nothing OrElse form.IsDisposed Then Return
         Post(form, Sub() form.Close())
         If Not WaitUntil(Function() MainWindow() Is Nothing, 30000) Then
-            Throw New TimeoutException("The main window did not close; open: " & String.Join(", ", Application.OpenForms.Cast(Of Form)().Select(Function(f) f.GetType().Name & If(f.Visible, "", " (hidden)"))))
+            Dim crash As FormUnhandledException = FindForm(Of FormUnhandledException)()
+            Throw New TimeoutException("The main window did not close; open: " & String.Join(", ", Application.OpenForms.Cast(Of Form)().Select(Function(f) f.GetType().Name & If(f.Visible, "", " (hidden)"))) &
+                                       If(crash Is Nothing, "", vbLf & OnUi(crash, Function() crash.TextBoxStack.Text)))
         End If
     End Sub
 End Class
