@@ -2,7 +2,8 @@
 # Builds everything, then runs the 002 library's tests and each test class of the program in a test host of its
 # own (every start of the program is a process of its own, and Mono's Windows Forms keeps process-wide state).
 # Run it under a display: xvfb-run -a bash tests/run.sh
-# OwnClassesTests is left out for now: under one shared UI thread its tests are not yet stable (issue 6 stays open).
+# OwnClassesTests runs one test a host: a test that leaves the shared UI thread busy stops the later ones.
+# LocalListShowsNamesIconsAndTheSpecialEntries is left out: it fails (2 distinct icons where it expects 3; issue 6).
 set -euo pipefail
 cd "$(dirname "$0")/.."
 export MONO_IOMAP=all
@@ -10,4 +11,10 @@ dotnet build FTPSiteManager3.sln
 dotnet test tests/XceedSSHProtocols.Tests --no-build
 for class in FtpJobsTests SftpJobsTests FormMainJobsTests WindowsCallsTests VendorServicesTests ResourcesTests; do
   dotnet test tests/FTPSiteManager3.Tests --no-build --filter "FullyQualifiedName~FTPSiteManager3.Tests.$class."
+done
+for test in SplashShowsAtStartAndClosesWhenTheMainWindowLoads BrowseTabListsProjectsWithThumbnailsAndOpensTheirSite \
+    LocalFileOpensWithTheDesktopsOpener OptionsProxyPasswordIsReadBackAfterRestart RecentProjectIsListedAndOpensItsSite \
+    AboutShowsTheNameAndVersion SiteAddedWithAPasswordReadsItBackAfterRestart SiteIsEditedThenRemoved \
+    BrowseInTheSiteDialogPicksALocalFolder; do
+  dotnet test tests/FTPSiteManager3.Tests --no-build --filter "FullyQualifiedName=FTPSiteManager3.Tests.OwnClassesTests.$test"
 done
