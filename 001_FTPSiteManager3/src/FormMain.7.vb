@@ -17,12 +17,16 @@ Partial Public Class FormMain
     ''' connection that was set is found dropped, it tells the user and resets the server side.
     ''' </summary>
     Private Sub CheckControlContext()
+        ' A worker thread (a delete batch listing a folder) hands the whole update to the window's
+        ' thread: Mono's controls fail when they are changed from two threads.
+        If Me.InvokeRequired Then
+            Me.Invoke(New MethodInvoker(AddressOf CheckControlContext))
+            Exit Sub
+        End If
         ' A connection that is still set but no longer reports connected is treated as dropped.
         ' Clearing m_currentCon below means this block runs only once per drop, so the message is
         ' not repeated on later calls.
         If m_currentCon IsNot Nothing AndAlso Not CurrentlyConnected() Then
-            ' Only the message box goes through Invoke; the lines after this If run on whichever
-            ' thread called the method.
             If Me.InvokeRequired Then 'voir MSDN pour savoir quand il y a un thread crosserror
                 Dim msgDelegate As New MsgDisconnectedDelegate(AddressOf MsgBoxDisconnected)
                 Me.Invoke(msgDelegate)
