@@ -471,12 +471,13 @@ Partial Public Class FormMain
         m_iconExtractor.DeleteBitmap(baseHandle)
 
         'Small drives
-        m_iconExtractor.GetIconFromFilename(Environment.GetFolderPath(Environment.SpecialFolder.ProgramFiles), 0, baseHandle, strTmp)
+        ' The folder icon, from a folder every system has (Program Files has no path under Mono).
+        m_iconExtractor.GetIconFromFilename(Application.StartupPath, 0, baseHandle, strTmp)
         imgIconsSmall.Images.Add(Bitmap.FromHbitmap(New IntPtr(baseHandle)))
         m_iconExtractor.DeleteBitmap(baseHandle)
 
         'Large drives
-        m_iconExtractor.GetIconFromFilename(Environment.GetFolderPath(Environment.SpecialFolder.ProgramFiles), -1, baseHandle, strTmp)
+        m_iconExtractor.GetIconFromFilename(Application.StartupPath, -1, baseHandle, strTmp)
         imgIconsLarge.Images.Add(Bitmap.FromHbitmap(New IntPtr(baseHandle)))
         m_iconExtractor.DeleteBitmap(baseHandle)
 

@@ -504,13 +504,14 @@ Public Class FormProgress
         imgIconsLarge.Images.Add(System.Drawing.Bitmap.FromHbitmap(New System.IntPtr(iconHandle)))
         m_iconExtractor.DeleteBitmap(iconHandle)
 
-        ' This fourth pair lands at IMG_FOLDER.
-        m_iconExtractor.GetIconFromFilename(Environment.GetFolderPath(System.Environment.SpecialFolder.ProgramFiles), 0, iconHandle, displayname)
+        ' This fourth pair lands at IMG_FOLDER: the icon of the program's own folder, which
+        ' exists on every system (Program Files has no path under Mono).
+        m_iconExtractor.GetIconFromFilename(Application.StartupPath, 0, iconHandle, displayname)
         imgIconsSmall.Images.Add(System.Drawing.Bitmap.FromHbitmap(New System.IntPtr(iconHandle)))
         m_iconExtractor.DeleteBitmap(iconHandle)
 
         ' Get the large bitmap
-        m_iconExtractor.GetIconFromFilename(Environment.GetFolderPath(System.Environment.SpecialFolder.ProgramFiles), -1, iconHandle, displayname)
+        m_iconExtractor.GetIconFromFilename(Application.StartupPath, -1, iconHandle, displayname)
         imgIconsLarge.Images.Add(System.Drawing.Bitmap.FromHbitmap(New System.IntPtr(iconHandle)))
         m_iconExtractor.DeleteBitmap(iconHandle)
 

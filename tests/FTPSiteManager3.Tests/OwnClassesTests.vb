@@ -273,6 +273,8 @@ Public Class OwnClassesTests
             Assert.True(TestSupport.WaitUntil(Function() TestSupport.OnUi(dlg, Function() dlg.txtLocalDir.Text) <> ""))
             Assert.Equal(Environment.GetFolderPath(Environment.SpecialFolder.Personal), TestSupport.OnUi(dlg, Function() dlg.txtLocalDir.Text))
             TestSupport.OnUi(dlg, Sub() dlg.ButQuit.PerformClick())
+            ' The main window is closed only once the dialog's own loop has ended.
+            Assert.True(TestSupport.WaitUntil(Function() TestSupport.FindForm(Of FormConnection)() Is Nothing))
         Finally
             TestSupport.StopProgram(frm)
         End Try
