@@ -419,7 +419,7 @@ Partial Public Class FormMain
             End If
         Next
 
-        For Each item As ListViewItem In listLocal.Items
+        For Each item As ListViewItem In listLocal.Items.Cast(Of ListViewItem).ToArray()
             If item.Selected = False Then
                 item.Remove()
             End If
@@ -438,7 +438,7 @@ Partial Public Class FormMain
             End If
         Next
 
-        For Each item As ListViewItem In listServer.Items
+        For Each item As ListViewItem In listServer.Items.Cast(Of ListViewItem).ToArray()
             If item.Selected = False Then
                 item.Remove()
             End If

@@ -38,14 +38,14 @@ Public Class FormTransferLog
         lvwLog.Items.Clear()
     End Sub
     ''' <summary>
-    ''' True only if some failed entry is a directory; False when empty.
+    ''' True if some failed entry is a file, which has a row to show; False when empty.
     ''' </summary>
     Public ReadOnly Property ShowRequired() As Boolean
         Get
             Dim n As Int32, de As Globals.DirEntry
             For n = 1 To m_colFailed.Count
                 de = m_colFailed.Item(n)
-                If de.dType = Globals.DirEntryType.DET_DIRECTORY Then
+                If de.dType <> Globals.DirEntryType.DET_DIRECTORY Then
                     Return True
                 End If
             Next n

@@ -65,10 +65,29 @@ Public Class FormMainJobsTests
                               End Sub)
     End Sub
 
+    ''' <summary>
+    ''' Opens the ribbon tab that holds the button, as a user does, then clicks the button.
+    ''' </summary>
     Private Sub Press(button As Control)
-        Assert.True(TestSupport.OnUi(frm, Function() button.Enabled), button.Name & " is disabled")
+        TestSupport.OnUi(frm, Sub()
+                                  Dim page As Control = button.Parent
+                                  While page IsNot Nothing AndAlso Not TypeOf page Is Elegant.Ui.RibbonTabPage
+                                      page = page.Parent
+                                  End While
+                                  If page IsNot Nothing Then frm.RibbonFile.CurrentTabPage = CType(page, Elegant.Ui.RibbonTabPage)
+                              End Sub)
+        Assert.True(TestSupport.OnUi(frm, Function() button.Enabled), button.Name & " is disabled" & State())
         TestSupport.Click(button)
     End Sub
+
+    ''' <summary>
+    ''' What is open, for a failure message.
+    ''' </summary>
+    Private Function State() As String
+        Dim text As FieldInfo = GetType(Form).Assembly.GetType("System.Windows.Forms.MessageBox+MessageBoxForm")?.GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic)
+        Return "; open: " & String.Join(", ", Application.OpenForms.Cast(Of Form)().ToArray().Select(
+            Function(f) f.GetType().Name & If(f.Visible, "", " (hidden)") & If(text IsNot Nothing AndAlso text.DeclaringType Is f.GetType(), " " & CStr(text.GetValue(f)), "")))
+    End Function
 
     Private Function Connected() As Boolean
         Return TestSupport.OnUi(frm, Function() frm.multiXceed IsNot Nothing AndAlso frm.multiXceed.IsConnected)
@@ -77,7 +96,7 @@ Public Class FormMainJobsTests
     Private Sub Connect()
         SelectItems(frm.listServer, siteName)
         Press(frm.boutonConnect)
-        Assert.True(TestSupport.WaitUntil(Function() Connected() AndAlso Not TestSupport.OnUi(frm, Function() frm.UseWaitCursor OrElse frm.Cursor = Cursors.WaitCursor)))
+        Assert.True(TestSupport.WaitUntil(Function() Connected() AndAlso Not TestSupport.OnUi(frm, Function() frm.UseWaitCursor OrElse frm.Cursor = Cursors.WaitCursor)), "not connected " & Connected() & TestSupport.OnUi(frm, Function() frm.Cursor.ToString() & frm.listServer.SelectedItems.Count & frm.boutonConnect.Enabled) & State())
     End Sub
 
     ''' <summary>
@@ -98,7 +117,34 @@ Public Class FormMainJobsTests
     ''' </summary>
     Private Sub WaitIdle()
         Assert.True(TestSupport.WaitUntil(Function() TestSupport.OnUi(frm, Function() Not frm.TransferInProgress AndAlso g_ftpOperationInProgress = 0 AndAlso
-                                                                          Application.OpenForms.Cast(Of Form)().All(Function(f) f Is frm OrElse Not f.Visible))))
+                                                                          Application.OpenForms.Cast(Of Form)().All(Function(f) f Is frm OrElse Not f.Visible))), "busy" & State())
+    End Sub
+
+    Private Sub ServerFile(name As String, text As String, Optional daysOld As Integer = 0)
+        Dim file As String = Path.Combine(serverDir, name)
+        IO.File.WriteAllText(file, text)
+        IO.File.SetLastWriteTime(file, Now.AddDays(-daysOld))
+        Run("chown", "ftpsm: " & file)
+    End Sub
+
+    Private Sub LocalFile(name As String, text As String, Optional daysOld As Integer = 0)
+        Dim file As String = Path.Combine(localDir, name)
+        IO.File.WriteAllText(file, text)
+        IO.File.SetLastWriteTime(file, Now.AddDays(-daysOld))
+    End Sub
+
+    Private Function ServerText(name As String) As String
+        Return IO.File.ReadAllText(Path.Combine(serverDir, name))
+    End Function
+
+    ''' <summary>
+    ''' Ends the label edit the program started on a row, as typing the name and Enter does.
+    ''' </summary>
+    Private Sub EndEdit(list As ListView, oldName As String, newName As String)
+        TestSupport.OnUi(frm, Sub()
+                                  Dim index As Integer = list.Items.Cast(Of ListViewItem)().First(Function(i) i.Text = oldName).Index
+                                  GetType(ListView).GetMethod("OnAfterLabelEdit", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(list, New Object() {New LabelEditEventArgs(index, newName)})
+                              End Sub)
     End Sub
 
     <Fact>
@@ -145,4 +191,275 @@ Public Class FormMainJobsTests
         Assert.Equal(data, File.ReadAllBytes(Path.Combine(localDir, "big.bin")))
         Assert.Equal("1 / 1 (100%)", labels("files"))
     End Sub
+    <Fact>
+    Public Sub OldSiteManagerSitesAreImportedOnce()
+        Dim legacy As String = "Connections\Connection1"
+        SaveSetting("DALSATIX FTP Site Manager", "Connections", "count", "1")
+        SaveSetting("DALSATIX FTP Site Manager", legacy, "EntryName", siteName)
+        SaveSetting("DALSATIX FTP Site Manager", legacy, "HostName", "127.0.0.1")
+        SaveSetting("DALSATIX FTP Site Manager", legacy, "Port", "2121")
+        SaveSetting("DALSATIX FTP Site Manager", legacy, "Username", "ftpsm")
+        SaveSetting("DALSATIX FTP Site Manager", legacy, "Password", g_crypto.Encrypt("ftpsm-pass", "DalsaTix.GalleTo.Globals"))
+        SaveSetting("DALSATIX FTP Site Manager", legacy, "RemoteDir", "/hm-" & id)
+        SaveSetting("DALSATIX FTP Site Manager", legacy, "LocalDir", localDir)
+        For Each key As String In {"PassiveMode", "UseFirewall"}
+            SaveSetting("DALSATIX FTP Site Manager", legacy, key, "1")
+        Next
+        SaveSetting("DALSATIX FTP Site Manager", legacy, "StartPage", "")
+        g_connections = New Collection
+        SaveConnections()
+        Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\DALSATIX\GALLETO").SetValue("scannedFTP1Connections", False)
+        Try
+            frm = TestSupport.StartProgram()
+            Connect()
+            Assert.Equal("/hm-" & id, TestSupport.OnUi(frm, Function() frm.cboRemoteDir.Text))
+            TestSupport.StopProgram(frm)
+            ' The import runs once: a second start lists the site once.
+            frm = TestSupport.StartProgram()
+            Assert.Single(Items(frm.listServer).Where(Function(n) n = siteName))
+        Finally
+            DeleteSetting("DALSATIX FTP Site Manager", "Connections")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub UploadAsksAboutFilesTheServerHas()
+        ' The server's copy of newer.txt is the newer one; the others are older than the local files.
+        For Each n As String In {"ow", "newer", "ren", "skip"}
+            ServerFile(n & ".txt", "server " & n, If(n = "newer", 0, 3))
+            LocalFile(n & ".txt", "local " & n, If(n = "newer", 3, 0))
+        Next
+        StartWithSite()
+        Connect()
+        SelectItems(frm.listLocal, "ow.txt", "newer.txt", "ren.txt", "skip.txt")
+        Press(frm.contextualBoutonUploadLocal)
+        Dim asked As New List(Of String)
+        For i As Integer = 1 To 4
+            Dim dlg As FormFileAlreadyExists = TestSupport.WaitForForm(Of FormFileAlreadyExists)()
+            Dim name As String = TestSupport.OnUi(dlg, Function() dlg.targetNameLabel.Text)
+            asked.Add(name)
+            TestSupport.OnUi(dlg, Sub()
+                                      dlg.overwriteRadio.Checked = (name = "ow.txt")
+                                      dlg.overwriteNewerRadio.Checked = (name = "newer.txt")
+                                      dlg.renameRadio.Checked = (name = "ren.txt")
+                                      dlg.skipRadio.Checked = (name = "skip.txt")
+                                      dlg.okButton.PerformClick()
+                                  End Sub)
+            If name = "ren.txt" Then
+                Dim popup As FormTextPopup = TestSupport.WaitForForm(Of FormTextPopup)()
+                TestSupport.OnUi(popup, Sub()
+                                            popup.textName.Text = "ren2"
+                                            popup.buttonOk.PerformClick()
+                                        End Sub)
+            End If
+        Next
+        FinishTransfer()
+        WaitIdle()
+        Assert.Equal({"newer.txt", "ow.txt", "ren.txt", "skip.txt"}, asked.OrderBy(Function(n) n).ToArray())
+        Assert.Equal("local ow", ServerText("ow.txt"))
+        Assert.Equal("server newer", ServerText("newer.txt"))
+        Assert.Equal("server ren", ServerText("ren.txt"))
+        Assert.Equal("local ren", ServerText("ren2.txt"))
+        Assert.Equal("server skip", ServerText("skip.txt"))
+
+        ' Cancel ends the batch before anything is sent, and the next batch asks again.
+        LocalFile("skip.txt", "local skip again")
+        SelectItems(frm.listLocal, "skip.txt")
+        Press(frm.contextualBoutonUploadLocal)
+        Dim again As FormFileAlreadyExists = TestSupport.WaitForForm(Of FormFileAlreadyExists)()
+        TestSupport.OnUi(again, Sub() again.cancelBtn.PerformClick())
+        WaitIdle()
+        Assert.Equal("server skip", ServerText("skip.txt"))
+        SelectItems(frm.listLocal, "skip.txt")
+        Press(frm.contextualBoutonUploadLocal)
+        again = TestSupport.WaitForForm(Of FormFileAlreadyExists)()
+        TestSupport.OnUi(again, Sub()
+                                    again.overwriteRadio.Checked = True
+                                    again.okButton.PerformClick()
+                                End Sub)
+        FinishTransfer()
+        WaitIdle()
+        Assert.Equal("local skip again", ServerText("skip.txt"))
+    End Sub
+
+    <Fact>
+    Public Sub UploadSiteSendsTheFilesChangedSinceADate()
+        LocalFile("index.html", "new page")
+        LocalFile("old.html", "old page", 30)
+        StartWithSite()
+        Connect()
+        Press(frm.boutonUploadSite)
+        Dim dlg As FormUploadSite = TestSupport.WaitForForm(Of FormUploadSite)()
+        TestSupport.OnUi(dlg, Sub()
+                                  dlg.txtSourceDir.Text = localDir
+                                  dlg.txtDestDir.Text = "/hm-" & id
+                                  dlg.radByDateTime.Checked = True
+                                  dlg.dtDate.Value = Now.AddDays(-7)
+                                  dlg.dtTime.Value = Now
+                                  dlg.butOK.PerformClick()
+                              End Sub)
+        Assert.StartsWith("1 ", TestSupport.AnswerMessageBox(DialogResult.Yes))
+        FinishTransfer()
+        WaitIdle()
+        Assert.Equal("new page", ServerText("index.html"))
+        Assert.False(File.Exists(Path.Combine(serverDir, "old.html")))
+    End Sub
+
+    <Fact>
+    Public Sub UpdateServerAndUpdateLocalSendWhatTheOtherSideLacks()
+        For Each n As String In {"a.txt", "b.txt", "c.txt"}
+            LocalFile(n, "local " & n)
+        Next
+        ServerFile("a.txt", "server a.txt")
+        ServerFile("z.txt", "server z.txt")
+        StartWithSite()
+        Connect()
+        Press(frm.UpdateServerFilesButton)
+        FinishTransfer()
+        WaitIdle()
+        Assert.Equal("local b.txt", ServerText("b.txt"))
+        Assert.Equal("local c.txt", ServerText("c.txt"))
+        Assert.Equal("server a.txt", ServerText("a.txt"))
+
+        Press(frm.UpdateLocalFilesButton)
+        FinishTransfer()
+        WaitIdle()
+        Assert.Equal("server z.txt", File.ReadAllText(Path.Combine(localDir, "z.txt")))
+        Assert.Equal("local a.txt", File.ReadAllText(Path.Combine(localDir, "a.txt")))
+    End Sub
+
+    <Fact>
+    Public Sub CompareColoursBothListsAndSynchronisedBrowsingGoesToTheRoot()
+        LocalFile("newer-here.txt", "l", 0)
+        ServerFile("newer-here.txt", "s", 3)
+        LocalFile("newer-there.txt", "l", 3)
+        ServerFile("newer-there.txt", "s", 0)
+        LocalFile("only-here.txt", "l")
+        ServerFile("only-there.txt", "s")
+        StartWithSite()
+        Connect()
+        Press(frm.butToggleDirCompare)
+        ' Offered when the default transfer mode is binary: switching to text is declined.
+        TestSupport.AnswerMessageBox(DialogResult.No)
+        WaitIdle()
+        Dim colour = Function(list As ListView, name As String) TestSupport.OnUi(frm, Function() list.Items.Cast(Of ListViewItem)().First(Function(i) i.Text = name).BackColor)
+        Assert.Equal(Color.LightGreen, colour(frm.listLocal, "newer-here.txt"))
+        Assert.Equal(Color.LightPink, colour(frm.listServer, "newer-here.txt"))
+        Assert.Equal(Color.LightPink, colour(frm.listLocal, "newer-there.txt"))
+        Assert.Equal(Color.LightGreen, colour(frm.listServer, "newer-there.txt"))
+        Assert.Equal(Color.LightGoldenrodYellow, colour(frm.listLocal, "only-here.txt"))
+        Assert.Equal(Color.LightGoldenrodYellow, colour(frm.listServer, "only-there.txt"))
+
+        Press(frm.butToggleSynchBrowsing)
+        WaitIdle()
+        Assert.Equal("/", TestSupport.OnUi(frm, Function() frm.cboRemoteDir.Text))
+        Assert.Contains("hm-" & id, Items(frm.listServer))
+    End Sub
+
+    <Fact>
+    Public Sub SearchKeepsTheMatchingNamesInBothLists()
+        LocalFile("report.txt", "l")
+        LocalFile("photo.jpg", "l")
+        ServerFile("old-report.txt", "s")
+        ServerFile("index.html", "s")
+        StartWithSite()
+        Connect()
+        TestSupport.OnUi(frm, Sub() frm.searchText.Text = "report")
+        Assert.Equal({"report.txt"}, Items(frm.listLocal))
+        Assert.Equal({"old-report.txt"}, Items(frm.listServer))
+        TestSupport.OnUi(frm, Sub() frm.searchText.Text = "")
+        Assert.Contains("photo.jpg", Items(frm.listLocal))
+        Assert.Contains("index.html", Items(frm.listServer))
+    End Sub
+
+    <Fact>
+    Public Sub DeleteOlderFilesKeepsTheNewerOnes()
+        ServerFile("old.txt", "s", 10)
+        ServerFile("new.txt", "s", 0)
+        StartWithSite()
+        Connect()
+        SelectItems(frm.listServer, "old.txt", "new.txt")
+        Press(frm.AdvandcedDelete)
+        Dim dlg As FormOlderThan = TestSupport.WaitForForm(Of FormOlderThan)()
+        TestSupport.OnUi(dlg, Sub()
+                                  dlg.dtDate.Value = Now.AddDays(-5)
+                                  dlg.butOK.PerformClick()
+                              End Sub)
+        Assert.True(TestSupport.WaitUntil(Function() Not File.Exists(Path.Combine(serverDir, "old.txt"))))
+        WaitIdle()
+        Assert.True(File.Exists(Path.Combine(serverDir, "new.txt")))
+        Assert.Equal({"..", "new.txt"}, Items(frm.listServer))
+    End Sub
+
+    <Fact>
+    Public Sub FailedTransfersAreListedAndRetried()
+        LocalFile("a.txt", "local a")
+        Run("chown", "root: " & serverDir)
+        StartWithSite()
+        Connect()
+        SelectItems(frm.listLocal, "a.txt")
+        Press(frm.contextualBoutonUploadLocal)
+        FinishTransfer()
+        Dim log As FormTransferLog = TestSupport.WaitForForm(Of FormTransferLog)()
+        Assert.Equal({"a.txt"}, TestSupport.OnUi(log, Function() log.lvwLog.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text).ToArray()))
+        Run("chown", "ftpsm: " & serverDir)
+        TestSupport.OnUi(log, Sub() log.butRetryAll.PerformClick())
+        FinishTransfer()
+        WaitIdle()
+        Assert.Equal("local a", ServerText("a.txt"))
+    End Sub
+
+    <Fact>
+    Public Sub LocalNewFolderRenameAndDelete()
+        LocalFile("a.txt", "l")
+        StartWithSite()
+        Connect()
+        Press(frm.contextualBoutonCreateNewFolderLocal)
+        Dim folder As String = ResMan.GetString("NewFolder")
+        Assert.True(TestSupport.WaitUntil(Function() Directory.Exists(Path.Combine(localDir, folder))))
+        EndEdit(frm.listLocal, folder, "docs")
+        Assert.True(Directory.Exists(Path.Combine(localDir, "docs")))
+
+        SelectItems(frm.listLocal, "a.txt")
+        Press(frm.contextualBoutonRenameLocal)
+        EndEdit(frm.listLocal, "a.txt", "b.txt")
+        Assert.True(File.Exists(Path.Combine(localDir, "b.txt")))
+
+        Press(frm.contextualBoutonRefreshLocal)
+        Assert.True(TestSupport.WaitUntil(Function() Items(frm.listLocal).Contains("docs") AndAlso Items(frm.listLocal).Contains("b.txt")))
+        SelectItems(frm.listLocal, "docs", "b.txt")
+        Press(frm.contextualBoutonDeleteLocal)
+        TestSupport.AnswerMessageBox(DialogResult.Yes)
+        Assert.True(TestSupport.WaitUntil(Function() Not Directory.Exists(Path.Combine(localDir, "docs")) AndAlso Not File.Exists(Path.Combine(localDir, "b.txt"))))
+        Assert.Equal({".."}, Items(frm.listLocal))
+    End Sub
+
+    <Fact>
+    Public Sub OptionsAreSavedAndReadBack()
+        frm = TestSupport.StartProgram()
+        Dim size As String = CStr(New Random().Next(100000, 999999))
+        Press(frm.butOptions)
+        Dim cfg As FormConfig = TestSupport.WaitForForm(Of FormConfig)()
+        Dim previous As String = TestSupport.OnUi(cfg, Function() cfg.txtMaxFileSize.Text)
+        TestSupport.OnUi(cfg, Sub()
+                                  cfg.txtMaxFileSize.Text = size
+                                  cfg.radOpenExecute.Checked = True
+                                  cfg.butOK.PerformClick()
+                              End Sub)
+        ' The settings are saved once the dialog has returned, before it is disposed.
+        Assert.True(TestSupport.WaitUntil(Function() cfg.IsDisposed))
+        TestSupport.StopProgram(frm)
+        frm = TestSupport.StartProgram()
+        Press(frm.butOptions)
+        cfg = TestSupport.WaitForForm(Of FormConfig)()
+        Assert.Equal(size, TestSupport.OnUi(cfg, Function() cfg.txtMaxFileSize.Text))
+        Assert.True(TestSupport.OnUi(cfg, Function() cfg.radOpenExecute.Checked))
+        TestSupport.OnUi(cfg, Sub()
+                                  cfg.txtMaxFileSize.Text = previous
+                                  cfg.radUpload.Checked = True
+                                  cfg.butOK.PerformClick()
+                              End Sub)
+        Assert.True(TestSupport.WaitUntil(Function() cfg.IsDisposed))
+    End Sub
+
 End Class

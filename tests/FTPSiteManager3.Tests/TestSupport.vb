@@ -69,7 +69,13 @@ Public NotInheritable Class TestSupport
         Dim deadline As Date = Now.AddMilliseconds(timeoutMs)
         Do
             Dim form As FormMain = MainWindow()
-            If form IsNot Nothing AndAlso form.IsHandleCreated AndAlso OnUi(form, Function() form.Visible) Then Return form
+            If form IsNot Nothing AndAlso form.IsHandleCreated AndAlso OnUi(form, Function() form.Visible) AndAlso FindForm(Of FormLoad)() Is Nothing Then
+                ' Returned once the window has the focus: a focus arriving later would end the first
+                ' selection a test makes (the lists clear it when they lose the focus).
+                OnUi(form, Sub() form.Activate())
+                WaitUntil(Function() OnUi(form, Function() form.ContainsFocus), 5000)
+                Return form
+            End If
             If failure IsNot Nothing Then Throw New Exception("The program did not start", failure)
             Thread.Sleep(100)
         Loop While Now < deadline
