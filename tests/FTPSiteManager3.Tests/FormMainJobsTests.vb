@@ -462,4 +462,12 @@ Public Class FormMainJobsTests
         Assert.True(TestSupport.WaitUntil(Function() cfg.IsDisposed))
     End Sub
 
+    <Fact>
+    Public Sub ClosingTheWindowClosesTheConnection()
+        StartWithSite()
+        Connect()
+        Dim client As IMultiXceedFtp = frm.multiXceed
+        TestSupport.StopProgram(frm)
+        Assert.False(client.IsConnected)
+    End Sub
 End Class
