@@ -343,6 +343,8 @@ Public Class FormMainJobsTests
         TestSupport.AnswerMessageBox(DialogResult.No)
         WaitIdle()
         Dim colour = Function(list As ListView, name As String) TestSupport.OnUi(frm, Function() list.Items.Cast(Of ListViewItem)().First(Function(i) i.Text = name).BackColor)
+        ' The lists are coloured once the comparison has run after the answer.
+        TestSupport.WaitUntil(Function() colour(frm.listLocal, "newer-here.txt") <> SystemColors.Window, 10000)
         Assert.Equal(Color.LightGreen, colour(frm.listLocal, "newer-here.txt"))
         Assert.Equal(Color.LightPink, colour(frm.listServer, "newer-here.txt"))
         Assert.Equal(Color.LightPink, colour(frm.listLocal, "newer-there.txt"))
