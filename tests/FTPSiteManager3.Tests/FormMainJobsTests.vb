@@ -442,6 +442,8 @@ Public Class FormMainJobsTests
         Dim size As String = CStr(New Random().Next(100000, 999999))
         Press(frm.butOptions)
         Dim cfg As FormConfig = TestSupport.WaitForForm(Of FormConfig)()
+        ' The boxes are filled by the dialog's Load, which may end after the dialog shows.
+        Assert.True(TestSupport.WaitUntil(Function() TestSupport.OnUi(cfg, Function() cfg.txtMaxFileSize.Text) <> ""))
         Dim previous As String = TestSupport.OnUi(cfg, Function() cfg.txtMaxFileSize.Text)
         TestSupport.OnUi(cfg, Sub()
                                   cfg.txtMaxFileSize.Text = size
@@ -454,6 +456,7 @@ Public Class FormMainJobsTests
         frm = TestSupport.StartProgram()
         Press(frm.butOptions)
         cfg = TestSupport.WaitForForm(Of FormConfig)()
+        Assert.True(TestSupport.WaitUntil(Function() TestSupport.OnUi(cfg, Function() cfg.txtMaxFileSize.Text) <> ""))
         Assert.Equal(size, TestSupport.OnUi(cfg, Function() cfg.txtMaxFileSize.Text))
         Assert.True(TestSupport.OnUi(cfg, Function() cfg.radOpenExecute.Checked))
         TestSupport.OnUi(cfg, Sub()
