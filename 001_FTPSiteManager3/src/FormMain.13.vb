@@ -285,7 +285,6 @@ Partial Public Class FormMain
         EstablishConnection = True
     End Function
 
-    Private Delegate Sub MsgDisconnectedDelegate()
 
     Private Async Sub listServer_ItemActivate(ByVal sender As Object, ByVal e As System.EventArgs) Handles listServer.ItemActivate
 

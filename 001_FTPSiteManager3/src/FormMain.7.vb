@@ -27,12 +27,7 @@ Partial Public Class FormMain
         ' Clearing m_currentCon below means this block runs only once per drop, so the message is
         ' not repeated on later calls.
         If m_currentCon IsNot Nothing AndAlso Not CurrentlyConnected() Then
-            If Me.InvokeRequired Then 'voir MSDN pour savoir quand il y a un thread crosserror
-                Dim msgDelegate As New MsgDisconnectedDelegate(AddressOf MsgBoxDisconnected)
-                Me.Invoke(msgDelegate)
-            Else
-                MsgBoxDisconnected()
-            End If
+            MsgBoxDisconnected()
             m_currentCon = Nothing
             LabelServer.Text = ResMan.GetString("NotConnected")
             SwitchToRootRemote()
