@@ -568,6 +568,8 @@ Partial Public Class FormMain
         End With
         li.Tag = de
 
+        ' The rename reads the focused item; Windows' edit focuses it, Mono's does not.
+        li.Focused = True
         li.BeginEdit()
 
     End Sub

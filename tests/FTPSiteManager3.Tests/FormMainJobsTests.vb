@@ -53,13 +53,14 @@ Public Class FormMainJobsTests
     End Function
 
     ''' <summary>
-    ''' Selects the named rows as a click does: the list's MouseUp handler then sets the buttons.
+    ''' Selects the named rows as a click does: the first is focused, and the list's MouseUp handler then sets the buttons.
     ''' </summary>
     Private Sub SelectItems(list As ListView, ParamArray names As String())
         TestSupport.OnUi(frm, Sub()
                                   list.Focus()
                                   For Each item As ListViewItem In list.Items
                                       item.Selected = names.Contains(item.Text)
+                                      If item.Text = names(0) Then item.Focused = True
                                   Next
                                   GetType(Control).GetMethod("OnMouseUp", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(list, New Object() {New MouseEventArgs(MouseButtons.Left, 1, 1, 1, 0)})
                               End Sub)
@@ -80,13 +81,8 @@ Public Class FormMainJobsTests
         TestSupport.Click(button)
     End Sub
 
-    ''' <summary>
-    ''' What is open, for a failure message.
-    ''' </summary>
     Private Function State() As String
-        Dim text As FieldInfo = GetType(Form).Assembly.GetType("System.Windows.Forms.MessageBox+MessageBoxForm")?.GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic)
-        Return "; open: " & String.Join(", ", Application.OpenForms.Cast(Of Form)().ToArray().Select(
-            Function(f) f.GetType().Name & If(f.Visible, "", " (hidden)") & If(text IsNot Nothing AndAlso text.DeclaringType Is f.GetType(), " " & CStr(text.GetValue(f)), "")))
+        Return "; open: " & TestSupport.OpenForms()
     End Function
 
     Private Function Connected() As Boolean
@@ -109,6 +105,9 @@ Public Class FormMainJobsTests
             {"files", progress.lblAllFiles.Text}, {"bytes", progress.lblAllBytes.Text}, {"current", progress.lblCurrentBytes.Text},
             {"avg", progress.lblAvgSpeed.Text}, {"time", progress.lblAllTime.Text}})
         TestSupport.OnUi(progress, Sub() progress.ButClose.PerformClick())
+        ' The hidden dialog's modal loop ends at the next event from the display (a click's own ends it at once); the
+        ' next batch would show the dialog again inside it.
+        Assert.True(TestSupport.WaitUntil(Function() Not TestSupport.OnUi(frm, Function() progress.Modal)))
         Return labels
     End Function
 
@@ -138,14 +137,28 @@ Public Class FormMainJobsTests
     End Function
 
     ''' <summary>
-    ''' Ends the label edit the program started on a row, as typing the name and Enter does.
+    ''' Ends the label edit the program started on a row, as typing the name and Enter does: the row takes the name
+    ''' unless the program cancels the edit.
     ''' </summary>
     Private Sub EndEdit(list As ListView, oldName As String, newName As String)
         TestSupport.OnUi(frm, Sub()
-                                  Dim index As Integer = list.Items.Cast(Of ListViewItem)().First(Function(i) i.Text = oldName).Index
-                                  GetType(ListView).GetMethod("OnAfterLabelEdit", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(list, New Object() {New LabelEditEventArgs(index, newName)})
+                                  Dim item As ListViewItem = list.Items.Cast(Of ListViewItem)().First(Function(i) i.Text = oldName)
+                                  Dim e As New LabelEditEventArgs(item.Index, newName)
+                                  GetType(ListView).GetMethod("OnAfterLabelEdit", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(list, New Object() {e})
+                                  If Not e.CancelEdit Then item.Text = newName
                               End Sub)
     End Sub
+
+    ''' <summary>
+    ''' Drags what is selected in one list over the other, as the mouse does, and drops it there if the list takes it.
+    ''' </summary>
+    Private Function Drop(source As ListView, target As ListView) As DragDropEffects
+        Dim e As New DragEventArgs(New DataObject(source), 0, 0, 0, DragDropEffects.Copy, DragDropEffects.None)
+        TestSupport.OnUi(frm, Sub() GetType(Control).GetMethod("OnDragEnter", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(target, New Object() {e}))
+        ' Posted: the drop may open a dialog.
+        If e.Effect <> DragDropEffects.None Then TestSupport.Post(frm, Sub() GetType(Control).GetMethod("OnDragDrop", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(target, New Object() {e}))
+        Return e.Effect
+    End Function
 
     <Fact>
     Public Sub StartShowsTheSavedSites()
@@ -434,6 +447,66 @@ Public Class FormMainJobsTests
         TestSupport.AnswerMessageBox(DialogResult.Yes)
         Assert.True(TestSupport.WaitUntil(Function() Not Directory.Exists(Path.Combine(localDir, "docs")) AndAlso Not File.Exists(Path.Combine(localDir, "b.txt"))))
         Assert.Equal({".."}, Items(frm.listLocal))
+    End Sub
+
+    <Fact>
+    Public Sub ServerRibbonButtonsRefreshCreateRenameOpenAndDelete()
+        StartWithSite()
+        Connect()
+        ServerFile("late.txt", "late")
+        Press(frm.contextualBoutonRefreshServer)
+        Assert.True(TestSupport.WaitUntil(Function() Items(frm.listServer).Contains("late.txt")))
+
+        Press(frm.contextualBoutonCreateNewFolderServer)
+        Dim folder As String = ResMan.GetString("NewFolder")
+        Assert.True(TestSupport.WaitUntil(Function() Directory.Exists(Path.Combine(serverDir, folder))))
+        EndEdit(frm.listServer, folder, "pages")
+        Assert.True(Directory.Exists(Path.Combine(serverDir, "pages")))
+
+        SelectItems(frm.listServer, "late.txt")
+        Press(frm.contextualBoutonRenameServer)
+        EndEdit(frm.listServer, "late.txt", "later.txt")
+        Assert.Equal("late", ServerText("later.txt"))
+
+        ' Open downloads the file and hands it to the desktop's opener, here one that copies it.
+        Dim bin As String = Path.Combine(localDir, "bin")
+        Directory.CreateDirectory(bin)
+        File.WriteAllText(Path.Combine(bin, "xdg-open"), "#!/bin/sh" & vbLf & "cp ""$1"" '" & Path.Combine(bin, "opened") & "'" & vbLf)
+        Run("chmod", "+x " & Path.Combine(bin, "xdg-open"))
+        Environment.SetEnvironmentVariable("PATH", bin & ":" & Environment.GetEnvironmentVariable("PATH"))
+        SelectItems(frm.listServer, "later.txt")
+        Press(frm.contextualBoutonExecuteServer)
+        FinishTransfer()
+        Assert.True(TestSupport.WaitUntil(Function() File.Exists(Path.Combine(bin, "opened"))))
+        Assert.Equal("late", File.ReadAllText(Path.Combine(bin, "opened")))
+        WaitIdle()
+
+        SelectItems(frm.listServer, "pages", "later.txt")
+        Press(frm.contextualBoutonDeleteServer)
+        TestSupport.AnswerMessageBox(DialogResult.Yes)
+        Assert.True(TestSupport.WaitUntil(Function() Directory.GetFileSystemEntries(serverDir).Length = 0))
+        WaitIdle()
+        Assert.Equal({".."}, Items(frm.listServer))
+    End Sub
+
+    <Fact>
+    Public Sub DragFromLocalUploadsAndFromServerDownloads()
+        LocalFile("up.txt", "going up")
+        ServerFile("down.txt", "coming down")
+        StartWithSite()
+        Connect()
+        SelectItems(frm.listLocal, "up.txt")
+        Assert.Equal(DragDropEffects.Copy, Drop(frm.listLocal, frm.listServer))
+        FinishTransfer()
+        WaitIdle()
+        Assert.Equal("going up", ServerText("up.txt"))
+
+        SelectItems(frm.listServer, "down.txt")
+        Assert.Equal(DragDropEffects.None, Drop(frm.listServer, frm.listServer))
+        Assert.Equal(DragDropEffects.Copy, Drop(frm.listServer, frm.listLocal))
+        FinishTransfer()
+        WaitIdle()
+        Assert.Equal("coming down", File.ReadAllText(Path.Combine(localDir, "down.txt")))
     End Sub
 
     <Fact>

@@ -105,7 +105,7 @@ Public NotInheritable Class TestSupport
                              found = FindForm(Of T)()
                              Return found IsNot Nothing AndAlso found.IsHandleCreated AndAlso OnUi(found, Function() found.Visible)
                          End Function, timeoutMs) Then
-            Throw New TimeoutException(GetType(T).Name & " was not shown")
+            Throw New TimeoutException(GetType(T).Name & " was not shown; open: " & OpenForms())
         End If
         Return found
     End Function
@@ -155,6 +155,15 @@ Public NotInheritable Class TestSupport
         Return text
     End Function
 
+    ''' <summary>
+    ''' The open forms, with a message box's text, for a failure message.
+    ''' </summary>
+    Public Shared Function OpenForms() As String
+        Dim text As Reflection.FieldInfo = GetType(Form).Assembly.GetType("System.Windows.Forms.MessageBox+MessageBoxForm")?.GetField("msgbox_text", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+        Return String.Join(", ", Application.OpenForms.Cast(Of Form)().ToArray().Select(
+            Function(f) f.GetType().Name & If(f.Visible, "", " (hidden)") & If(text IsNot Nothing AndAlso text.DeclaringType Is f.GetType(), ": " & CStr(text.GetValue(f)), "")))
+    End Function
+
     Public Shared Function WaitUntil(condition As Func(Of Boolean), Optional timeoutMs As Integer = 30000) As Boolean
         Dim deadline As Date = Now.AddMilliseconds(timeoutMs)
         Do
@@ -172,7 +181,7 @@ Public NotInheritable Class TestSupport
         Post(form, Sub() form.Close())
         If Not WaitUntil(Function() MainWindow() Is Nothing, 30000) Then
             Dim crash As FormUnhandledException = FindForm(Of FormUnhandledException)()
-            Throw New TimeoutException("The main window did not close; open: " & String.Join(", ", Application.OpenForms.Cast(Of Form)().Select(Function(f) f.GetType().Name & If(f.Visible, "", " (hidden)"))) &
+            Throw New TimeoutException("The main window did not close; open: " & OpenForms() &
                                        If(crash Is Nothing, "", vbLf & OnUi(crash, Function() crash.TextBoxStack.Text)))
         End If
     End Sub
