@@ -13,7 +13,5 @@ for class in FtpJobsTests SftpJobsTests WindowsCallsTests VendorServicesTests Re
   dotnet test tests/FTPSiteManager3.Tests --no-build --filter "FullyQualifiedName~FTPSiteManager3.Tests.$class."
 done
 for test in $(dotnet test tests/FTPSiteManager3.Tests --no-build --list-tests | grep -oE 'FTPSiteManager3\.Tests\.(OwnClassesTests|FormMainJobsTests)\.[A-Za-z0-9_]+' | sort -u); do
-  # Their waits on the windows are timed, so a test that fails is run once more; a broken job fails both times.
-  dotnet test tests/FTPSiteManager3.Tests --no-build --filter "FullyQualifiedName=$test" ||
-    dotnet test tests/FTPSiteManager3.Tests --no-build --filter "FullyQualifiedName=$test"
+  dotnet test tests/FTPSiteManager3.Tests --no-build --filter "FullyQualifiedName=$test"
 done

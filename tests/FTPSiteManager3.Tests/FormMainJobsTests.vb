@@ -105,11 +105,18 @@ Public Class FormMainJobsTests
             {"files", progress.lblAllFiles.Text}, {"bytes", progress.lblAllBytes.Text}, {"current", progress.lblCurrentBytes.Text},
             {"avg", progress.lblAvgSpeed.Text}, {"time", progress.lblAllTime.Text}})
         TestSupport.OnUi(progress, Sub() progress.ButClose.PerformClick())
-        ' The hidden dialog's modal loop ends at the next event from the display (a click's own ends it at once); the
-        ' next batch would show the dialog again inside it.
-        Assert.True(TestSupport.WaitUntil(Function() Not TestSupport.OnUi(frm, Function() progress.Modal)))
+        WaitModalEnd(progress)
         Return labels
     End Function
+
+    ''' <summary>
+    ''' Waits until a dialog the test has answered ends its modal loop. A hidden dialog's loop ends at the next event
+    ''' from the display (a click's own ends it at once); a step posted before that would run inside it, and could not
+    ''' show that dialog again.
+    ''' </summary>
+    Private Sub WaitModalEnd(dialog As Form)
+        Assert.True(TestSupport.WaitUntil(Function() Not TestSupport.OnUi(frm, Function() dialog.Modal)), dialog.Name & " stays modal")
+    End Sub
 
     ''' <summary>
     ''' Waits until the program is idle again: no dialog of its own open and the lists refreshed.
@@ -148,6 +155,19 @@ Public Class FormMainJobsTests
                                   If Not e.CancelEdit Then item.Text = newName
                               End Sub)
     End Sub
+
+    ''' <summary>
+    ''' Puts a desktop opener first on the PATH, as xdg-open is called; it writes what it is asked to open to the file
+    ''' whose name it returns.
+    ''' </summary>
+    Private Function Opener() As String
+        Dim bin As String = Path.Combine(localDir, "bin")
+        Directory.CreateDirectory(bin)
+        File.WriteAllText(Path.Combine(bin, "xdg-open"), "#!/bin/sh" & vbLf & "printf '%s' ""$1"" > '" & Path.Combine(bin, "opened") & "'" & vbLf)
+        Run("chmod", "+x " & Path.Combine(bin, "xdg-open"))
+        Environment.SetEnvironmentVariable("PATH", bin & ":" & Environment.GetEnvironmentVariable("PATH"))
+        Return Path.Combine(bin, "opened")
+    End Function
 
     ''' <summary>
     ''' Drags what is selected in one list over the other, as the mouse does, and drops it there if the list takes it.
@@ -281,6 +301,7 @@ Public Class FormMainJobsTests
         Press(frm.contextualBoutonUploadLocal)
         Dim again As FormFileAlreadyExists = TestSupport.WaitForForm(Of FormFileAlreadyExists)()
         TestSupport.OnUi(again, Sub() again.cancelBtn.PerformClick())
+        WaitModalEnd(again)
         WaitIdle()
         Assert.Equal("server skip", ServerText("skip.txt"))
         SelectItems(frm.listLocal, "skip.txt")
@@ -468,17 +489,13 @@ Public Class FormMainJobsTests
         EndEdit(frm.listServer, "late.txt", "later.txt")
         Assert.Equal("late", ServerText("later.txt"))
 
-        ' Open downloads the file and hands it to the desktop's opener, here one that copies it.
-        Dim bin As String = Path.Combine(localDir, "bin")
-        Directory.CreateDirectory(bin)
-        File.WriteAllText(Path.Combine(bin, "xdg-open"), "#!/bin/sh" & vbLf & "cp ""$1"" '" & Path.Combine(bin, "opened") & "'" & vbLf)
-        Run("chmod", "+x " & Path.Combine(bin, "xdg-open"))
-        Environment.SetEnvironmentVariable("PATH", bin & ":" & Environment.GetEnvironmentVariable("PATH"))
+        ' Open downloads the file and hands it to the desktop's opener.
+        Dim opened As String = Opener()
         SelectItems(frm.listServer, "later.txt")
         Press(frm.contextualBoutonExecuteServer)
         FinishTransfer()
-        Assert.True(TestSupport.WaitUntil(Function() File.Exists(Path.Combine(bin, "opened"))))
-        Assert.Equal("late", File.ReadAllText(Path.Combine(bin, "opened")))
+        Assert.True(TestSupport.WaitUntil(Function() File.Exists(opened)))
+        Assert.Equal("late", File.ReadAllText(File.ReadAllText(opened)))
         WaitIdle()
 
         SelectItems(frm.listServer, "pages", "later.txt")
@@ -541,9 +558,59 @@ Public Class FormMainJobsTests
     End Sub
 
     <Fact>
-    Public Sub ClosingTheWindowClosesTheConnection()
-        StartWithSite()
+    Public Sub OptionsHelpOpensTheHelpFileAtItsTopic()
+        Dim opened As String = Opener()
+        frm = TestSupport.StartProgram()
+        Press(frm.butOptions)
+        Dim cfg As FormConfig = TestSupport.WaitForForm(Of FormConfig)()
+        TestSupport.OnUi(cfg, Sub() cfg.ButHelp.PerformClick())
+        Assert.True(TestSupport.WaitUntil(Function() File.Exists(opened)))
+        Assert.Equal(New Uri(Path.Combine(Application.StartupPath, "FTPSiteManager3.htm")).AbsoluteUri & "#" & HelpID.Configuration, File.ReadAllText(opened))
+        TestSupport.OnUi(cfg, Sub() cfg.butCancel.PerformClick())
+        Assert.True(TestSupport.WaitUntil(Function() cfg.IsDisposed))
+    End Sub
+
+    <Fact>
+    Public Sub AnUnexpectedErrorIsShownAndTheProgramGoesOn()
+        frm = TestSupport.StartProgram()
+        Press(frm.butOptions)
+        Dim cfg As FormConfig = TestSupport.WaitForForm(Of FormConfig)()
+        Assert.True(TestSupport.WaitUntil(Function() TestSupport.OnUi(cfg, Function() cfg.txtMaxFileSize.Text) <> ""))
+        TestSupport.OnUi(cfg, Sub() cfg.txtMaxFileSize.Text = "many")
+        TestSupport.MouseClick(cfg.butOK)
+        Dim crash As FormUnhandledException = TestSupport.WaitForForm(Of FormUnhandledException)()
+        Assert.Contains("InvalidCastException", TestSupport.OnUi(crash, Function() crash.TextBoxStack.Text))
+        TestSupport.OnUi(crash, Sub() crash.ButIgnore.PerformClick())
+        Assert.True(TestSupport.WaitUntil(Function() crash.IsDisposed OrElse Not TestSupport.OnUi(frm, Function() crash.Visible)))
+        TestSupport.OnUi(cfg, Sub() cfg.butCancel.PerformClick())
+        Assert.True(TestSupport.WaitUntil(Function() cfg.IsDisposed))
+        Assert.True(TestSupport.OnUi(frm, Function() frm.Visible))
+    End Sub
+
+    ' The window can be closed while a transfer still runs once the progress dialog is gone: an aborted SFTP batch ends
+    ' the file it is sending first.
+    <Fact>
+    Public Sub ClosingWaitsForTheTransferAndClosesTheConnection()
+        Using f As New FileStream(Path.Combine(localDir, "huge.bin"), FileMode.Create)
+            f.SetLength(400L * 1024 * 1024)
+        End Using
+        StartWithSite(sftp:=True)
         Connect()
+        SelectItems(frm.listLocal, "huge.bin")
+        Press(frm.contextualBoutonUploadLocal)
+        Assert.Equal(ResMan.GetString("BigFiles"), TestSupport.AnswerMessageBox(DialogResult.Yes))
+        Dim progress As FormProgress = TestSupport.WaitForForm(Of FormProgress)()
+        Assert.True(TestSupport.WaitUntil(Function() File.Exists(Path.Combine(serverDir, "huge.bin"))))
+        TestSupport.Post(progress, Sub() progress.butAbort.PerformClick())
+        Assert.Equal(ResMan.GetString("AbortConfirm"), TestSupport.AnswerMessageBox(DialogResult.Yes))
+        ' The window can be closed once the dialog's modal loop has ended.
+        WaitModalEnd(progress)
+        Assert.True(TestSupport.OnUi(frm, Function() frm.TransferInProgress), "the file was sent before the window was closed")
+        TestSupport.Post(frm, Sub() frm.Close())
+        Assert.Equal(ResMan.GetString("AbortBeforeDisconnect"), TestSupport.AnswerMessageBox(DialogResult.OK))
+        WaitIdle()
+        Assert.Equal(400L * 1024 * 1024, New FileInfo(Path.Combine(serverDir, "huge.bin")).Length)
+
         Dim client As IMultiXceedFtp = frm.multiXceed
         TestSupport.StopProgram(frm)
         Assert.False(client.IsConnected)

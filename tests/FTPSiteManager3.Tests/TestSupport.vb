@@ -12,14 +12,17 @@ Imports System.Threading
 Public NotInheritable Class TestSupport
 
     ''' <summary>
-    ''' FormMain reads FTPSiteManager3.INI beside the running exe; under the test host that is the
-    ''' host's folder, so the copy the build puts beside the tests goes there too.
+    ''' FormMain reads FTPSiteManager3.INI, and Help opens FTPSiteManager3.htm, beside the running
+    ''' exe; under the test host that is the host's folder, so the copies the build puts beside the
+    ''' tests go there too.
     ''' </summary>
-    Public Shared Sub PlaceIni()
-        Dim target As String = Path.Combine(Application.StartupPath, "FTPSiteManager3.INI")
-        If Not File.Exists(target) Then
-            File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "FTPSiteManager3.INI"), target)
-        End If
+    Public Shared Sub PlaceProgramFiles()
+        For Each name As String In {"FTPSiteManager3.INI", "FTPSiteManager3.htm"}
+            Dim target As String = Path.Combine(Application.StartupPath, name)
+            If Not File.Exists(target) Then
+                File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, name), target)
+            End If
+        Next
     End Sub
 
     ' Mono's WinForms posts every Await continuation (WindowsFormsSynchronizationContext) to one
@@ -33,7 +36,7 @@ Public NotInheritable Class TestSupport
     ''' Starts the program and returns its main window once it is shown.
     ''' </summary>
     Public Shared Function StartProgram(Optional timeoutMs As Integer = 60000) As FormMain
-        PlaceIni()
+        PlaceProgramFiles()
         ' A new process starts with no sites loaded, no server operation counted and ribbon commands
         ' that no earlier window handles.
         g_connections = New Collection
@@ -135,6 +138,21 @@ Public NotInheritable Class TestSupport
     Public Shared Sub Click(c As Control)
         Dim onClick As Reflection.MethodInfo = GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
         Post(c, Sub() onClick.Invoke(c, New Object() {EventArgs.Empty}))
+    End Sub
+
+    ''' <summary>
+    ''' Clicks a button with the mouse's own messages, posted to its window: what its handler throws then reaches
+    ''' the program's handler of unexpected errors as from a user's click (Click and Post keep it).
+    ''' </summary>
+    Public Shared Sub MouseClick(c As Control)
+        Dim xplat As Type = GetType(Control).Assembly.GetType("System.Windows.Forms.XplatUI")
+        Dim msg As Type = GetType(Control).Assembly.GetType("System.Windows.Forms.Msg")
+        Dim postMessage As Reflection.MethodInfo = xplat.GetMethod("PostMessage", Reflection.BindingFlags.Static Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic, Nothing, {GetType(IntPtr), msg, GetType(IntPtr), GetType(IntPtr)}, Nothing)
+        Dim handle As IntPtr = OnUi(c, Function() c.Handle)
+        Dim at As New IntPtr((c.Height \ 2) << 16 Or (c.Width \ 2))
+        ' WM_LBUTTONDOWN with the left button down (MK_LBUTTON), then WM_LBUTTONUP.
+        postMessage.Invoke(Nothing, {handle, [Enum].ToObject(msg, &H201), New IntPtr(1), at})
+        postMessage.Invoke(Nothing, {handle, [Enum].ToObject(msg, &H202), IntPtr.Zero, at})
     End Sub
 
     ''' <summary>
