@@ -148,12 +148,14 @@ Public Class FormMainJobsTests
     ''' unless the program cancels the edit.
     ''' </summary>
     Private Sub EndEdit(list As ListView, oldName As String, newName As String)
-        TestSupport.OnUi(frm, Sub()
-                                  Dim item As ListViewItem = list.Items.Cast(Of ListViewItem)().First(Function(i) i.Text = oldName)
-                                  Dim e As New LabelEditEventArgs(item.Index, newName)
-                                  GetType(ListView).GetMethod("OnAfterLabelEdit", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(list, New Object() {e})
-                                  If Not e.CancelEdit Then item.Text = newName
-                              End Sub)
+        ' Waited for with a time limit: a failed rename shows a message box.
+        Dim ended As IAsyncResult = frm.BeginInvoke(New Action(Sub()
+                                                                   Dim item As ListViewItem = list.Items.Cast(Of ListViewItem)().First(Function(i) i.Text = oldName)
+                                                                   Dim e As New LabelEditEventArgs(item.Index, newName)
+                                                                   GetType(ListView).GetMethod("OnAfterLabelEdit", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(list, New Object() {e})
+                                                                   If Not e.CancelEdit Then item.Text = newName
+                                                               End Sub))
+        Assert.True(ended.AsyncWaitHandle.WaitOne(30000), "the rename of " & oldName & " did not end" & State())
     End Sub
 
     ''' <summary>
