@@ -159,19 +159,6 @@ Public Class FormMainJobsTests
     End Sub
 
     ''' <summary>
-    ''' Puts a desktop opener first on the PATH, as xdg-open is called; it writes what it is asked to open to the file
-    ''' whose name it returns.
-    ''' </summary>
-    Private Function Opener() As String
-        Dim bin As String = Path.Combine(localDir, "bin")
-        Directory.CreateDirectory(bin)
-        File.WriteAllText(Path.Combine(bin, "xdg-open"), "#!/bin/sh" & vbLf & "printf '%s' ""$1"" > '" & Path.Combine(bin, "opened") & "'" & vbLf)
-        Run("chmod", "+x " & Path.Combine(bin, "xdg-open"))
-        Environment.SetEnvironmentVariable("PATH", bin & ":" & Environment.GetEnvironmentVariable("PATH"))
-        Return Path.Combine(bin, "opened")
-    End Function
-
-    ''' <summary>
     ''' Drags what is selected in one list over the other, as the mouse does, and drops it there if the list takes it.
     ''' </summary>
     Private Function Drop(source As ListView, target As ListView) As DragDropEffects
@@ -492,7 +479,7 @@ Public Class FormMainJobsTests
         Assert.Equal("late", ServerText("later.txt"))
 
         ' Open downloads the file and hands it to the desktop's opener.
-        Dim opened As String = Opener()
+        Dim opened As String = TestSupport.Opener(Directory.CreateDirectory(Path.Combine(localDir, "bin")).FullName)
         SelectItems(frm.listServer, "later.txt")
         Press(frm.contextualBoutonExecuteServer)
         FinishTransfer()
@@ -561,7 +548,7 @@ Public Class FormMainJobsTests
 
     <Fact>
     Public Sub OptionsHelpOpensTheHelpFileAtItsTopic()
-        Dim opened As String = Opener()
+        Dim opened As String = TestSupport.Opener(Directory.CreateDirectory(Path.Combine(localDir, "bin")).FullName)
         frm = TestSupport.StartProgram()
         Press(frm.butOptions)
         Dim cfg As FormConfig = TestSupport.WaitForForm(Of FormConfig)()

@@ -225,13 +225,9 @@ Public Class OwnClassesTests
         Dim folder As String = NewFolder()
         Dim file As String = Path.Combine(folder, "notes.txt")
         IO.File.WriteAllText(file, "text")
-        ' The desktop's opener, as xdg-open is called: it notes what it was asked to open.
         Dim bin As String = NewFolder()
-        Dim opened As String = Path.Combine(bin, "opened")
-        IO.File.WriteAllText(Path.Combine(bin, "xdg-open"), "#!/bin/sh" & vbLf & "printf '%s' ""$1"" > '" & opened & "'" & vbLf)
-        Process.Start("chmod", "+x " & Path.Combine(bin, "xdg-open")).WaitForExit()
         Dim pathBefore As String = Environment.GetEnvironmentVariable("PATH")
-        Environment.SetEnvironmentVariable("PATH", bin & ":" & pathBefore)
+        Dim opened As String = TestSupport.Opener(bin)
         Dim frm As FormMain = TestSupport.StartProgram()
         Try
             TestSupport.OnUi(frm, Sub()

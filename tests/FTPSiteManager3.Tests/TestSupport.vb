@@ -166,20 +166,41 @@ Public NotInheritable Class TestSupport
                          End Function, timeoutMs) Then
             Throw New TimeoutException("No message box was shown")
         End If
-        Dim textField As Reflection.FieldInfo = box.GetType().GetField("msgbox_text", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
-        Dim text As String = If(textField Is Nothing, box.Text, CStr(textField.GetValue(box)))
+        Dim text As String = If(MessageBoxText(box), box.Text)
         OnUi(box, Sub() box.DialogResult = answer)
         WaitUntil(Function() Not Application.OpenForms.Cast(Of Form)().ToArray().Contains(box), timeoutMs)
         Return text
     End Function
 
     ''' <summary>
+    ''' The text of a message box (MsgBox, MessageBox.Show), or Nothing for another form.
+    ''' </summary>
+    Private Shared Function MessageBoxText(f As Form) As String
+        Dim textField As Reflection.FieldInfo = f.GetType().GetField("msgbox_text", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+        Return If(f.GetType().Name = "MessageBoxForm" AndAlso textField IsNot Nothing, CStr(textField.GetValue(f)), Nothing)
+    End Function
+
+    ''' <summary>
     ''' The open forms, with a message box's text, for a failure message.
     ''' </summary>
     Public Shared Function OpenForms() As String
-        Dim text As Reflection.FieldInfo = GetType(Form).Assembly.GetType("System.Windows.Forms.MessageBox+MessageBoxForm")?.GetField("msgbox_text", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
         Return String.Join(", ", Application.OpenForms.Cast(Of Form)().ToArray().Select(
-            Function(f) f.GetType().Name & If(f.Visible, "", " (hidden)") & If(text IsNot Nothing AndAlso text.DeclaringType Is f.GetType(), ": " & CStr(text.GetValue(f)), "")))
+            Function(f)
+                Dim text As String = MessageBoxText(f)
+                Return f.GetType().Name & If(f.Visible, "", " (hidden)") & If(text Is Nothing, "", ": " & text)
+            End Function))
+    End Function
+
+    ''' <summary>
+    ''' Puts a desktop opener in the folder, first on the PATH, as xdg-open is called: it writes what it
+    ''' is asked to open to the file whose name it returns.
+    ''' </summary>
+    Public Shared Function Opener(folder As String) As String
+        Dim opened As String = Path.Combine(folder, "opened")
+        File.WriteAllText(Path.Combine(folder, "xdg-open"), "#!/bin/sh" & vbLf & "printf '%s' ""$1"" > '" & opened & "'" & vbLf)
+        Process.Start("chmod", "+x " & Path.Combine(folder, "xdg-open")).WaitForExit()
+        Environment.SetEnvironmentVariable("PATH", folder & ":" & Environment.GetEnvironmentVariable("PATH"))
+        Return opened
     End Function
 
     Public Shared Function WaitUntil(condition As Func(Of Boolean), Optional timeoutMs As Integer = 30000) As Boolean
