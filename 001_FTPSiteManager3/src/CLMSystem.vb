@@ -217,6 +217,18 @@ Namespace Global.LMFTPUtilWRP
         End Sub
 
         ''' <summary>
+        ''' Opens a web address with the desktop's opener: xdg-open on Unix, where Process.Start
+        ''' does not hand a URL on; elsewhere the shell.
+        ''' </summary>
+        Public Shared Sub OpenURL(ByVal url As String)
+            If IsUnix Then
+                Process.Start(New ProcessStartInfo("xdg-open", """" & url & """") With {.UseShellExecute = False})
+            Else
+                Process.Start(url)
+            End If
+        End Sub
+
+        ''' <summary>
         ''' Shows a topic of the help file, opened with the desktop's program for it; an HTML help
         ''' file is opened at the anchor named by the topic number. A missing help file is reported.
         ''' </summary>
@@ -227,12 +239,7 @@ Namespace Global.LMFTPUtilWRP
             End If
             Dim ext As String = Path.GetExtension(helpFile).ToLowerInvariant()
             If ext = ".htm" OrElse ext = ".html" Then
-                Dim url As String = New Uri(Path.GetFullPath(helpFile)).AbsoluteUri & "#" & topic
-                If IsUnix Then
-                    Process.Start(New ProcessStartInfo("xdg-open", """" & url & """") With {.UseShellExecute = False})
-                Else
-                    Process.Start(url)
-                End If
+                OpenURL(New Uri(Path.GetFullPath(helpFile)).AbsoluteUri & "#" & topic)
             ElseIf IsUnix Then
                 ShellExecuteA("", helpFile)
             Else

@@ -6,7 +6,7 @@ Public Class FormConnection
 
 #Region "label click event"
     Private Sub LinkLabel1_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs)
-        Process.Start(ResMan.GetString("LMSOFTHOSTINGURL"))
+        CLMSystem.OpenURL(ResMan.GetString("LMSOFTHOSTINGURL"))
     End Sub
 #End Region
 
@@ -349,19 +349,19 @@ Public Class FormConnection
     End Sub
 
     Private Sub Button2_Click(ByVal sender As Object, ByVal e As EventArgs) Handles butBuyNow.Click
-        Process.Start(ResMan.GetString("WEBSOLUTIONURL"))
+        CLMSystem.OpenURL(ResMan.GetString("WEBSOLUTIONURL"))
     End Sub
 
     Private Sub LinkLabel3_LinkClicked(ByVal sender As Object, ByVal e As LinkLabelLinkClickedEventArgs) Handles LinkLabel3.LinkClicked
-        Process.Start(ResMan.GetString("WEBSOLUTIONURL"))
+        CLMSystem.OpenURL(ResMan.GetString("WEBSOLUTIONURL"))
     End Sub
 
     Private Sub LinkLabel2_LinkClicked(ByVal sender As Object, ByVal e As LinkLabelLinkClickedEventArgs) Handles LinkLabel2.LinkClicked
-        Process.Start(ResMan.GetString("LMSOFTHOSTINGURL"))
+        CLMSystem.OpenURL(ResMan.GetString("LMSOFTHOSTINGURL"))
     End Sub
 
     Private Sub Button1_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button1.Click
-        Process.Start(ResMan.GetString("LMSOFTHOSTINGURL"))
+        CLMSystem.OpenURL(ResMan.GetString("LMSOFTHOSTINGURL"))
     End Sub
 
     Private Sub butCheck_Click(ByVal sender As Object, ByVal e As EventArgs) Handles butCheck.Click

@@ -151,7 +151,11 @@ Partial Public Class FormMain
             Dim objDir As DirectoryInfo
             Try
                 objDir = New DirectoryInfo(LmSystemCombo1.CurrentDir)
-                If objDir.Exists AndAlso objDir.Parent.Exists Then LmSystemCombo1.CurrentDir = objDir.Parent.FullName
+                If objDir.Exists AndAlso objDir.Parent.Exists Then
+                    LmSystemCombo1.CurrentDir = objDir.Parent.FullName
+                    ' Synchronised browsing makes the same move on the server.
+                    If butToggleSynchBrowsing.Pressed Then AttemptRemoteDirChange("<CDUP>")
+                End If
             Catch
             End Try
             Exit Sub
@@ -172,6 +176,7 @@ Partial Public Class FormMain
             LmSystemCombo1.CurrentDir = "<MY.COMPUTER>"
         Else
             LmSystemCombo1.CurrentDir = objDir2.fullpath
+            If objDir2.dType = DirEntryType.DET_DIRECTORY AndAlso butToggleSynchBrowsing.Pressed Then AttemptRemoteDirChange(objDir2.filename)
         End If
     End Sub
 

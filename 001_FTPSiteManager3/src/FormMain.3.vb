@@ -149,15 +149,16 @@ Partial Public Class FormMain
 
             FtpOperationInProgress = True
 
+            Dim changed As Boolean
             'Essaie vainement de passer dans le changement
             Try
                 'CDUP si demandé (has to be handled separately)
                 If newDir = "<CDUP>" Then
                     ' "<CDUP>" is a marker value, not a folder name, and is sent as a move to the
                     ' parent folder.
-                    multiXceed.ChangeToParentFolder()
+                    changed = multiXceed.ChangeToParentFolder()
                 Else
-                    multiXceed.SetCurrentFolder(newDir)
+                    changed = multiXceed.SetCurrentFolder(newDir)
                 End If
             Catch
                 MsgBox(ResMan.GetString("ChrDirFailed"), MsgBoxStyle.Exclamation)
@@ -165,9 +166,12 @@ Partial Public Class FormMain
                 ' are reset on this path too.
                 Exit Sub
             End Try
+            ' A refused change has already shown ChrDirFailed.
+            If Not changed Then Exit Sub
 
-            ' The bar is only updated after the server accepted the folder change.
-            UpdateRemoteBar(newDir)
+            ' The bar is only updated after the server accepted the folder change, with the
+            ' folder's path as the client keeps it.
+            UpdateRemoteBar(multiXceed.GetCurrentFolder)
 
         Catch ex As System.Exception When m_abortBatch = True
             'Abandon de l'opération suite à une action de l'utilisateur
@@ -575,7 +579,7 @@ Partial Public Class FormMain
 
                 ' il faut verifier si on a donne ce dossier pour écrasement de la part de l'utilisateur pour poursuivre
                 Dim separatorPos As Integer = de.fullpath.Length - 2
-                While de.fullpath(separatorPos) <> "\"
+                While de.fullpath(separatorPos) <> "\" AndAlso de.fullpath(separatorPos) <> IO.Path.DirectorySeparatorChar
                     separatorPos -= 1
                 End While
                 Dim parent As String = de.fullpath.Remove(separatorPos + 1)

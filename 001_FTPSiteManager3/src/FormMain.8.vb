@@ -32,9 +32,7 @@ Partial Public Class FormMain
 #End Region
 
     Private Sub Help_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles butHelp.Click
-        ' Process.Start on .NET Framework goes through the shell by default, so a link string
-        ' opens in the user's default handler.
-        Process.Start(ResMan.GetString("HelpLink"))
+        LMFTPUtilWRP.CLMSystem.OpenURL(ResMan.GetString("HelpLink"))
     End Sub
 
     ''' <summary>

@@ -74,7 +74,6 @@ Partial Class FormSubDomain
     'ButOK
     '
     resources.ApplyResources(Me.ButOK, "ButOK")
-    Me.ButOK.DialogResult = System.Windows.Forms.DialogResult.OK
     Me.ButOK.Name = "ButOK"
     Me.ButOK.UseVisualStyleBackColor = true
     '

@@ -14,7 +14,7 @@ Public Class FormSubDomain
             Case Else
                 language = "en"
         End Select
-        Process.Start("http://www.hostingvendor.example/sites/" & language)
+        LMFTPUtilWRP.CLMSystem.OpenURL("http://www.hostingvendor.example/sites/" & language)
     End Sub
 
 
@@ -111,8 +111,6 @@ Public Class FormSubDomain
     Private Sub ButOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButOK.Click
         If txtCode.Text = "" Then
             MsgBox(ResMan.GetString("RES_MUSTENTERCODE"), MsgBoxStyle.Exclamation, ResMan.GetString("RES_ERROR"))
-            ' ButOK has DialogResult OK, so clicking it would close the dialog; resetting to None
-            ' keeps it open.
             DialogResult = System.Windows.Forms.DialogResult.None
             Exit Sub
         End If

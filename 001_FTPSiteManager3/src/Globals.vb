@@ -162,7 +162,7 @@ Public Module Globals
                 ' Use uppercase to compare names.
                 If UCase(DirectCast(g_connections.Item(insertPos), DALSATIXHostingServer).displayName) > UCase(newHost.displayName) Then Exit For
             Next insertPos
-            If insertPos = g_connections.Count OrElse g_connections.Count = 0 Then
+            If insertPos > g_connections.Count Then
                 g_connections.Add(newHost, newHost.displayName)
             Else
                 g_connections.Add(newHost, newHost.displayName & insertPos.ToString(), Before:=insertPos)

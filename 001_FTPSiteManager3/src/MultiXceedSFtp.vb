@@ -165,13 +165,11 @@ Public Class MultiXceedSFtp
             semaphores(0).WaitOne()
             Try
                 ' An absolute path is stored under ".", so "/www" becomes "./www". A relative name
-                ' is appended, so "./www" plus "img" gives "./www/img". An empty name throws on
-                ' folder(0) and shows the failure message.
-                If folder(0) = "/" Then
-                    _currentFolder = "." & folder
-                Else
-                    _currentFolder += ("/" & folder)
-                End If
+                ' is appended, so "./www" plus "img" gives "./www/img". An empty name, or a folder
+                ' the server lacks, throws and shows the failure message.
+                Dim newFolder As String = If(folder(0) = "/", "." & folder, _currentFolder & "/" & folder)
+                If Not New SFtpFolder(_xceedDic(0), newFolder).Exists Then Throw New DirectoryNotFoundException(newFolder)
+                _currentFolder = newFolder
                 Return True
             Catch ex As Exception
                 MsgBox(ResMan.GetString("ChrDirFailed"), MsgBoxStyle.Exclamation, "")

@@ -177,7 +177,7 @@ Public Class FormMainJobsTests
         Next
         SaveConnections()
         frm = TestSupport.StartProgram()
-        Assert.Equal({siteName & " a", siteName & " b"}, Items(frm.listServer).Where(Function(n) n.StartsWith(siteName)).OrderBy(Function(n) n).ToArray())
+        Assert.Equal({siteName & " a", siteName & " b"}, Items(frm.listServer).Where(Function(n) n.StartsWith(siteName)).ToArray())
         Assert.False(Connected())
     End Sub
 
@@ -309,6 +309,9 @@ Public Class FormMainJobsTests
     Public Sub UploadSiteSendsTheFilesChangedSinceADate()
         LocalFile("index.html", "new page")
         LocalFile("old.html", "old page", 30)
+        Directory.CreateDirectory(Path.Combine(localDir, "sub"))
+        LocalFile(Path.Combine("sub", "page.html"), "new sub page")
+        LocalFile(Path.Combine("sub", "old.html"), "old sub page", 30)
         StartWithSite()
         Connect()
         Press(frm.boutonUploadSite)
@@ -321,11 +324,13 @@ Public Class FormMainJobsTests
                                   dlg.dtTime.Value = Now
                                   dlg.butOK.PerformClick()
                               End Sub)
-        Assert.StartsWith("1 ", TestSupport.AnswerMessageBox(DialogResult.Yes))
+        Assert.StartsWith("2 ", TestSupport.AnswerMessageBox(DialogResult.Yes))
         FinishTransfer()
         WaitIdle()
         Assert.Equal("new page", ServerText("index.html"))
+        Assert.Equal("new sub page", ServerText(Path.Combine("sub", "page.html")))
         Assert.False(File.Exists(Path.Combine(serverDir, "old.html")))
+        Assert.False(File.Exists(Path.Combine(serverDir, "sub", "old.html")))
     End Sub
 
     <Fact>
@@ -352,7 +357,7 @@ Public Class FormMainJobsTests
     End Sub
 
     <Fact>
-    Public Sub CompareColoursBothListsAndSynchronisedBrowsingGoesToTheRoot()
+    Public Sub CompareColoursBothLists()
         LocalFile("newer-here.txt", "l", 0)
         ServerFile("newer-here.txt", "s", 3)
         LocalFile("newer-there.txt", "l", 3)
@@ -374,11 +379,51 @@ Public Class FormMainJobsTests
         Assert.Equal(Color.LightGreen, colour(frm.listServer, "newer-there.txt"))
         Assert.Equal(Color.LightGoldenrodYellow, colour(frm.listLocal, "only-here.txt"))
         Assert.Equal(Color.LightGoldenrodYellow, colour(frm.listServer, "only-there.txt"))
+    End Sub
 
+    ' Synchronised browsing starts the server at its root, then follows the local list: a local folder named as the
+    ' test's folder on the server, holding sub, beside the server's own.
+    <Theory>
+    <InlineData(False)>
+    <InlineData(True)>
+    Public Sub SynchronisedBrowsingFollowsTheLocalFolder(sftp As Boolean)
+        Directory.CreateDirectory(Path.Combine(localDir, "hm-" & id, "sub"))
+        Directory.CreateDirectory(Path.Combine(localDir, "hm-" & id, "local-only"))
+        LocalFile(Path.Combine("hm-" & id, "sub", "page.html"), "l", 3)
+        Directory.CreateDirectory(Path.Combine(serverDir, "sub"))
+        Run("chown", "ftpsm: " & Path.Combine(serverDir, "sub"))
+        ServerFile(Path.Combine("sub", "page.html"), "s")
+        StartWithSite(sftp)
+        Connect()
         Press(frm.butToggleSynchBrowsing)
+        TestSupport.AnswerMessageBox(DialogResult.No)
+        Dim remoteDir = Function() TestSupport.OnUi(frm, Function() frm.cboRemoteDir.Text)
+        Assert.True(TestSupport.WaitUntil(Function() remoteDir() = "/"), remoteDir())
         WaitIdle()
-        Assert.Equal("/", TestSupport.OnUi(frm, Function() frm.cboRemoteDir.Text))
-        Assert.Contains("hm-" & id, Items(frm.listServer))
+        ' Entering a local folder (a row activated, as a double click does) makes the same move on the server.
+        Dim enter = Sub(name As String)
+                        SelectItems(frm.listLocal, name)
+                        TestSupport.Post(frm, Sub() GetType(ListView).GetMethod("OnItemActivate", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(frm.listLocal, New Object() {EventArgs.Empty}))
+                    End Sub
+        enter("hm-" & id)
+        Assert.True(TestSupport.WaitUntil(Function() remoteDir() = "/hm-" & id), remoteDir())
+        enter("sub")
+        Assert.True(TestSupport.WaitUntil(Function() remoteDir() = "/hm-" & id & "/sub"), remoteDir())
+        WaitIdle()
+        Assert.Contains("page.html", Items(frm.listServer))
+        Dim colour = Function(list As ListView) TestSupport.OnUi(frm, Function() list.Items.Cast(Of ListViewItem)().First(Function(i) i.Text = "page.html").BackColor)
+        Assert.True(TestSupport.WaitUntil(Function() colour(frm.listServer) = Color.LightGreen), colour(frm.listServer).ToString())
+        Assert.Equal(Color.LightPink, colour(frm.listLocal))
+        enter("..")
+        Assert.True(TestSupport.WaitUntil(Function() remoteDir() = "/hm-" & id), remoteDir())
+        WaitIdle()
+        Assert.Contains("sub", Items(frm.listLocal))
+        ' A folder the server lacks: the server side stays where it was.
+        enter("local-only")
+        Assert.Equal(ResMan.GetString("ChrDirFailed"), TestSupport.AnswerMessageBox(DialogResult.OK))
+        WaitIdle()
+        Assert.Equal("/hm-" & id, remoteDir())
+        Assert.Contains("sub", Items(frm.listServer))
     End Sub
 
     <Fact>
@@ -557,6 +602,34 @@ Public Class FormMainJobsTests
         Assert.Equal(New Uri(Path.Combine(Application.StartupPath, "FTPSiteManager3.htm")).AbsoluteUri & "#" & HelpID.Configuration, File.ReadAllText(opened))
         TestSupport.OnUi(cfg, Sub() cfg.butCancel.PerformClick())
         Assert.True(TestSupport.WaitUntil(Function() cfg.IsDisposed))
+    End Sub
+
+    <Fact>
+    Public Sub HelpAndTheWebLinksOpenTheirAddresses()
+        Dim opened As String = TestSupport.Opener(Directory.CreateDirectory(Path.Combine(localDir, "bin")).FullName)
+        ' What the desktop's opener gets from a click.
+        Dim openedBy = Function(click As Action) As String
+                           File.Delete(opened)
+                           click()
+                           Assert.True(TestSupport.WaitUntil(Function() File.Exists(opened)), "nothing opened" & State())
+                           Return File.ReadAllText(opened)
+                       End Function
+        Dim linkClick = Sub(link As LinkLabel) TestSupport.Post(link, Sub() GetType(LinkLabel).GetMethod("OnLinkClicked", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(link, New Object() {New LinkLabelLinkClickedEventArgs(link.Links(0))}))
+        frm = TestSupport.StartProgram()
+        Assert.Equal(ResMan.GetString("HelpLink"), openedBy(Sub() Press(frm.butHelp)))
+        Press(frm.boutonAdd)
+        Dim dlg As FormConnection = TestSupport.WaitForForm(Of FormConnection)()
+        Assert.Equal(ResMan.GetString("LMSOFTHOSTINGURL"), openedBy(Sub() linkClick(dlg.LinkLabel2)))
+        Assert.Equal(ResMan.GetString("WEBSOLUTIONURL"), openedBy(Sub() linkClick(dlg.LinkLabel3)))
+        Assert.Equal(ResMan.GetString("WEBSOLUTIONURL"), openedBy(Sub() TestSupport.Click(dlg.butBuyNow)))
+        Assert.Equal(ResMan.GetString("LMSOFTHOSTINGURL"), openedBy(Sub() TestSupport.Click(dlg.Button1)))
+        TestSupport.Click(dlg.butRequestCode)
+        Dim trial As FormSubDomain = TestSupport.WaitForForm(Of FormSubDomain)()
+        Assert.Equal("http://www.hostingvendor.example/sites/en", openedBy(Sub() linkClick(trial.linklabelMoreInfo)))
+        TestSupport.OnUi(trial, Sub() trial.butCancel.PerformClick())
+        WaitModalEnd(trial)
+        TestSupport.OnUi(dlg, Sub() dlg.DialogResult = DialogResult.Cancel)
+        WaitModalEnd(dlg)
     End Sub
 
     <Fact>

@@ -356,7 +356,10 @@ Public Class OwnClassesTests
             Assert.Equal(ResMan.GetString("RES_APPNAME"), TestSupport.OnUi(about, Function() about.lblName.Text))
             ' The program's version, as Application.ProductVersion gives it inside the program.
             Dim version As String = GetType(FormMain).Assembly.GetCustomAttribute(Of AssemblyInformationalVersionAttribute)().InformationalVersion
-            Assert.Contains(version, TestSupport.OnUi(about, Function() about.lblVersion.Text))
+            Dim text As String = TestSupport.OnUi(about, Function() about.lblVersion.Text)
+            Assert.Contains(version, text)
+            ' Shown whole, with its service pack.
+            Assert.True(TestSupport.OnUi(about, Function() TextRenderer.MeasureText(text, about.lblVersion.Font).Width <= about.lblVersion.Width), text)
             TestSupport.OnUi(about, Sub() about.butOK.PerformClick())
             Assert.True(TestSupport.WaitUntil(Function() TestSupport.FindForm(Of FormAbout)() Is Nothing))
         Finally

@@ -174,6 +174,41 @@ Public Class VendorServicesTests
         End Using
     End Sub
 
+    ' The trial dialog (FormSubDomain) from the site dialog: an empty code, then an unknown one, leave it open with the
+    ' code typed; a known code closes it and fills the site.
+    <Fact>
+    Public Sub TrialDialogStaysOpenUntilItsCodeIsKnown()
+        Dim code As String = NewName()
+        Dim unknown As String = NewName()
+        AddToStandIn("trial/" & code, "domain=trial&subdomain=mytrial&username=trialuser&password=tp&host=127.0.0.1&folder=%2F&created_date=01-02-2021")
+        Dim server As New DALSATIXHostingServer With {.type = ConnectionType.TRIAL}
+        Dim codes As New Queue(Of String)({"", unknown, code})
+        ' The code box as each try finds it.
+        Dim found As New List(Of String)
+        Dim trying As Boolean = False
+        Using frm As New FormConnection(server)
+            frm.Show()
+            frm.ComboBox1.SelectedIndex = 2
+            Using dlg As New ModalDialogs(Sub(f, d)
+                                              Dim trial As FormSubDomain = TryCast(f, FormSubDomain)
+                                              If trial Is Nothing OrElse trying Then Return
+                                              trying = True
+                                              found.Add(trial.txtCode.Text)
+                                              ' Posted: the timer does not tick again inside its own tick, where a try's
+                                              ' message box would wait.
+                                              trial.BeginInvoke(Sub()
+                                                                    If codes.Count = 0 Then trial.butCancel.PerformClick() Else trial.txtCode.Text = codes.Dequeue() : trial.ButOK.PerformClick()
+                                                                    trying = False
+                                                                End Sub)
+                                          End Sub)
+                frm.butRequestCode.PerformClick()
+                Assert.Equal({ResMan.GetString("RES_MUSTENTERCODE"), "Unknown or expired trial code."}, dlg.Messages)
+            End Using
+            Assert.Equal({"", "", unknown}, found)
+            Assert.Equal("trialuser", frm.txtUsername.Text)
+        End Using
+    End Sub
+
     <Theory>
     <InlineData("Ann", "Smith", "ann@example.com", "annsite", "")>
     <InlineData("Ann", "", "ann@example.com", "annsite", "The field lastname is required.")>
