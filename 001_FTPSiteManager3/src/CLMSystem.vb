@@ -203,8 +203,7 @@ Namespace Global.LMFTPUtilWRP
                 If IsUnix Then
                     ' The program joins local paths with "\"; the opener gets the path the file system
                     ' knows (GetFullPath turns them to "/" where MONO_IOMAP maps them).
-                    Dim fullPath As String = IO.Path.GetFullPath(path)
-                    Process.Start(New ProcessStartInfo("xdg-open", """" & fullPath.Replace("""", "\""") & """") With {.UseShellExecute = False})
+                    OpenURL(IO.Path.GetFullPath(path))
                 Else
                     Dim psi As New ProcessStartInfo(path) With {.UseShellExecute = True}
                     If verb <> "" Then psi.Verb = verb
@@ -217,12 +216,12 @@ Namespace Global.LMFTPUtilWRP
         End Sub
 
         ''' <summary>
-        ''' Opens a web address with the desktop's opener: xdg-open on Unix, where Process.Start
-        ''' does not hand a URL on; elsewhere the shell.
+        ''' Opens a web address, or on Unix a file's path, with the desktop's opener: xdg-open on
+        ''' Unix, where Process.Start does not hand a URL on; elsewhere the shell.
         ''' </summary>
         Public Shared Sub OpenURL(ByVal url As String)
             If IsUnix Then
-                Process.Start(New ProcessStartInfo("xdg-open", """" & url & """") With {.UseShellExecute = False})
+                Process.Start(New ProcessStartInfo("xdg-open", """" & url.Replace("""", "\""") & """") With {.UseShellExecute = False})
             Else
                 Process.Start(url)
             End If

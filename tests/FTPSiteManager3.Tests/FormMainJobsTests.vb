@@ -139,6 +139,11 @@ Public Class FormMainJobsTests
         IO.File.SetLastWriteTime(file, Now.AddDays(-daysOld))
     End Sub
 
+    ' The background the comparison gave a row.
+    Private Function Colour(list As ListView, name As String) As Color
+        Return TestSupport.OnUi(frm, Function() list.Items.Cast(Of ListViewItem)().First(Function(i) i.Text = name).BackColor)
+    End Function
+
     Private Function ServerText(name As String) As String
         Return IO.File.ReadAllText(Path.Combine(serverDir, name))
     End Function
@@ -370,15 +375,14 @@ Public Class FormMainJobsTests
         ' Offered when the default transfer mode is binary: switching to text is declined.
         TestSupport.AnswerMessageBox(DialogResult.No)
         WaitIdle()
-        Dim colour = Function(list As ListView, name As String) TestSupport.OnUi(frm, Function() list.Items.Cast(Of ListViewItem)().First(Function(i) i.Text = name).BackColor)
         ' The lists are coloured once the comparison has run after the answer.
-        TestSupport.WaitUntil(Function() colour(frm.listLocal, "newer-here.txt") <> SystemColors.Window, 10000)
-        Assert.Equal(Color.LightGreen, colour(frm.listLocal, "newer-here.txt"))
-        Assert.Equal(Color.LightPink, colour(frm.listServer, "newer-here.txt"))
-        Assert.Equal(Color.LightPink, colour(frm.listLocal, "newer-there.txt"))
-        Assert.Equal(Color.LightGreen, colour(frm.listServer, "newer-there.txt"))
-        Assert.Equal(Color.LightGoldenrodYellow, colour(frm.listLocal, "only-here.txt"))
-        Assert.Equal(Color.LightGoldenrodYellow, colour(frm.listServer, "only-there.txt"))
+        TestSupport.WaitUntil(Function() Colour(frm.listLocal, "newer-here.txt") <> SystemColors.Window, 10000)
+        Assert.Equal(Color.LightGreen, Colour(frm.listLocal, "newer-here.txt"))
+        Assert.Equal(Color.LightPink, Colour(frm.listServer, "newer-here.txt"))
+        Assert.Equal(Color.LightPink, Colour(frm.listLocal, "newer-there.txt"))
+        Assert.Equal(Color.LightGreen, Colour(frm.listServer, "newer-there.txt"))
+        Assert.Equal(Color.LightGoldenrodYellow, Colour(frm.listLocal, "only-here.txt"))
+        Assert.Equal(Color.LightGoldenrodYellow, Colour(frm.listServer, "only-there.txt"))
     End Sub
 
     ' Synchronised browsing starts the server at its root, then follows the local list: a local folder named as the
@@ -411,9 +415,8 @@ Public Class FormMainJobsTests
         Assert.True(TestSupport.WaitUntil(Function() remoteDir() = "/hm-" & id & "/sub"), remoteDir())
         WaitIdle()
         Assert.Contains("page.html", Items(frm.listServer))
-        Dim colour = Function(list As ListView) TestSupport.OnUi(frm, Function() list.Items.Cast(Of ListViewItem)().First(Function(i) i.Text = "page.html").BackColor)
-        Assert.True(TestSupport.WaitUntil(Function() colour(frm.listServer) = Color.LightGreen), colour(frm.listServer).ToString())
-        Assert.Equal(Color.LightPink, colour(frm.listLocal))
+        Assert.True(TestSupport.WaitUntil(Function() Colour(frm.listServer, "page.html") = Color.LightGreen), Colour(frm.listServer, "page.html").ToString())
+        Assert.Equal(Color.LightPink, Colour(frm.listLocal, "page.html"))
         enter("..")
         Assert.True(TestSupport.WaitUntil(Function() remoteDir() = "/hm-" & id), remoteDir())
         WaitIdle()
