@@ -3,7 +3,9 @@
 # FTPSM_USER, FTPSM_HOME and FTPSM_RUN. Listens on 127.0.0.1 only:
 #   2121  plain FTP and explicit FTPS (AUTH TLS), passive ports 40000-40049
 #   9990  implicit FTPS, passive ports 40050-40099
-# The user is kept in its home folder (chroot), so "/" is $FTPSM_HOME. A self-signed certificate is made at start.
+# The user is kept in its home folder (chroot), so "/" is $FTPSM_HOME. A self-signed certificate for 127.0.0.1 is made
+# at start and trusted on this machine, in the system's store and in Mono's (the program verifies the server's
+# certificate), so TLS connects to 127.0.0.1; a name the certificate does not carry, such as localhost, is refused.
 # A second start leaves running listeners alone.
 set -eu
 run=${FTPSM_RUN:-/tmp/ftpsm-servers}
@@ -12,6 +14,13 @@ listening() { (exec 3<>"/dev/tcp/127.0.0.1/$1") 2>/dev/null; }
 if [ ! -s "$run/ftp.pem" ]; then
   openssl req -x509 -newkey rsa:2048 -nodes -days 3650 -subj /CN=127.0.0.1 \
     -keyout "$run/ftp.key" -out "$run/ftp.pem" 2>/dev/null
+fi
+trusted=/usr/local/share/ca-certificates/ftpsm-ftp.crt
+if ! cmp -s "$run/ftp.pem" "$trusted"; then
+  mkdir -p "$(dirname "$trusted")"
+  cp "$run/ftp.pem" "$trusted"
+  update-ca-certificates >/dev/null
+  cert-sync --quiet /etc/ssl/certs/ca-certificates.crt
 fi
 for spec in 2121:NO:40000:40049 9990:YES:40050:40099; do
   IFS=: read -r port implicit pmin pmax <<<"$spec"

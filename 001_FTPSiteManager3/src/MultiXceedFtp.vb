@@ -407,14 +407,14 @@ Public Class MultiXceedFtp
 					_xceedDic(0).Connect(_connection.host, _connection.port)
 				Case AuthenticationType.TLS_EXPLICIT
 					_xceedDic(0).Connect(_connection.host, _connection.port)
-					_xceedDic(0).Authenticate(AuthenticationMethod.Tls, VerificationFlags.None, Nothing)
+					_xceedDic(0).Authenticate(AuthenticationMethod.Tls, VerificationFlags.VerifyServer, Nothing)
 				Case AuthenticationType.TLS_IMPLICIT
-					_xceedDic(0).Connect(_connection.host, _connection.port, AuthenticationMethod.Tls, VerificationFlags.None, Nothing)
+					_xceedDic(0).Connect(_connection.host, _connection.port, AuthenticationMethod.Tls, VerificationFlags.VerifyServer, Nothing)
 				Case AuthenticationType.SSL_EXPLICIT
 					_xceedDic(0).Connect(_connection.host, _connection.port)
-					_xceedDic(0).Authenticate(AuthenticationMethod.Ssl, VerificationFlags.None, Nothing)
+					_xceedDic(0).Authenticate(AuthenticationMethod.Ssl, VerificationFlags.VerifyServer, Nothing)
 				Case AuthenticationType.SSL_IMPLICIT
-					_xceedDic(0).Connect(_connection.host, _connection.port, AuthenticationMethod.Ssl, VerificationFlags.None, Nothing)
+					_xceedDic(0).Connect(_connection.host, _connection.port, AuthenticationMethod.Ssl, VerificationFlags.VerifyServer, Nothing)
 			End Select
 		Catch ex As Exception
 			Return New KeyValuePair(Of Integer, String)(1, ex.Message)
@@ -737,14 +737,14 @@ Public Class MultiXceedFtp
 						_xceedDic(key).Connect(_connection.host, _connection.port)
 					Case AuthenticationType.TLS_EXPLICIT
 						_xceedDic(key).Connect(_connection.host, _connection.port)
-						_xceedDic(key).Authenticate(AuthenticationMethod.Tls, VerificationFlags.None, Nothing)
+						_xceedDic(key).Authenticate(AuthenticationMethod.Tls, VerificationFlags.VerifyServer, Nothing)
 					Case AuthenticationType.TLS_IMPLICIT
-						_xceedDic(key).Connect(_connection.host, _connection.port, AuthenticationMethod.Tls, VerificationFlags.None, Nothing)
+						_xceedDic(key).Connect(_connection.host, _connection.port, AuthenticationMethod.Tls, VerificationFlags.VerifyServer, Nothing)
 					Case AuthenticationType.SSL_EXPLICIT
 						_xceedDic(key).Connect(_connection.host, _connection.port)
-						_xceedDic(key).Authenticate(AuthenticationMethod.Ssl, VerificationFlags.None, Nothing)
+						_xceedDic(key).Authenticate(AuthenticationMethod.Ssl, VerificationFlags.VerifyServer, Nothing)
 					Case AuthenticationType.SSL_IMPLICIT
-						_xceedDic(key).Connect(_connection.host, _connection.port, AuthenticationMethod.Ssl, VerificationFlags.None, Nothing)
+						_xceedDic(key).Connect(_connection.host, _connection.port, AuthenticationMethod.Ssl, VerificationFlags.VerifyServer, Nothing)
 				End Select
 				Exit Do
 			Catch ex As Exception

@@ -86,7 +86,9 @@ Public Class MultiXceedSFtp
             RemoveSession(key)
         End If
         _xceedDic(key) = New SFtpSession(_sshClient)
-        _keyDic.Add(_xceedDic(key), key)
+        SyncLock _keyDic
+            _keyDic.Add(_xceedDic(key), key)
+        End SyncLock
 
         ' Attempt to enable trace logging of FTP commands
         Try
@@ -135,8 +137,14 @@ Public Class MultiXceedSFtp
     End Sub
 
     Private Sub RemoveSession(key As Integer)
-        If _xceedDic(key) IsNot Nothing AndAlso _keyDic.ContainsKey(_xceedDic(key)) Then
-            _keyDic.Remove(_xceedDic(key))
+        SyncLock _keyDic
+            If _xceedDic(key) IsNot Nothing AndAlso _keyDic.ContainsKey(_xceedDic(key)) Then
+                _keyDic.Remove(_xceedDic(key))
+            End If
+        End SyncLock
+        ' The log is closed so that the slot's next session can open it again.
+        If _xceedDic(key) IsNot Nothing AndAlso _xceedDic(key).TraceWriter IsNot Nothing Then
+            _xceedDic(key).TraceWriter.Close()
         End If
         semaphores(key).Dispose()
         ' A fresh semaphore starts at 0, so the slot cannot be claimed until it is connected and
@@ -182,14 +190,14 @@ Public Class MultiXceedSFtp
 
     Public Function ChangeToParentFolder() As Boolean Implements IMultiXceedFtp.ChangeToParentFolder
         If _connected Then
-            ' Only the exact value "/" set by Connect counts as the root here.
-            If _currentFolder = "/" Then
+            ' The root is "/" as Connect sets it, or "." as going up from "./www" leaves it.
+            If _currentFolder = "/" OrElse _currentFolder = "." Then
                 Return False
             End If
             semaphores(0).WaitOne()
             Try
-                ' Cuts at the last slash: "./www/img" becomes "./www", and "./www" leaves "",
-                ' which is reset to ".".
+                ' Cuts at the last slash: "./www/img" becomes "./www", and "./www" leaves ".". An
+                ' empty result is reset to ".".
                 _currentFolder = _currentFolder.Remove(_currentFolder.LastIndexOf("/", StringComparison.Ordinal))
                 If _currentFolder = "" Then
                     _currentFolder = "."
@@ -376,7 +384,7 @@ Public Class MultiXceedSFtp
         End If
 
         Try
-            Dim folder = New SFtpFolder(_xceedDic(key), Path.Combine(_currentFolder, newFolder))
+            Dim folder = New SFtpFolder(_xceedDic(key), _currentFolder & "/" & newFolder)
             ' An existing folder is left as is, so creating it again still returns True.
             If Not CType(folder, FileSystemItem).Exists Then
                 CType(folder, FileSystemItem).Create()
@@ -575,7 +583,7 @@ Public Class MultiXceedSFtp
                 _frmMain.SetLabelText(_frmMain.m_frmDeleteProgress.lblFile, ResMan.GetString("FtpRemoteListing"))
                 Dim remoteFiles As Microsoft.VisualBasic.Collection
                 Try
-                    Dim remotePath As String = Path.Combine(_currentFolder, list.filename)
+                    Dim remotePath As String = _currentFolder & "/" & list.filename
                     remoteFiles = _frmMain.GetRemoteBranch(remotePath)
                 Catch ex As Exception
                     ' A branch that cannot be listed ends the whole batch, not just this folder.
@@ -674,7 +682,13 @@ Public Class MultiXceedSFtp
         ElseIf TypeOf obj Is SFtpFile Then
             _sftpSession = CType(obj, SFtpFile).Session
         End If
-        _frmMain.FileTransfer(If(_sftpSession Is Nothing, 0, _keyDic(_sftpSession)), args)
+        Dim key As Integer = 0
+        If _sftpSession IsNot Nothing Then
+            SyncLock _keyDic
+                _keyDic.TryGetValue(_sftpSession, key)
+            End SyncLock
+        End If
+        _frmMain.FileTransfer(key, args)
     End Sub
 
     Public Async Function SetConnectionAmount(count As Integer) As Task Implements IMultiXceedFtp.SetConnectionAmount
@@ -728,9 +742,12 @@ Public Class MultiXceedSFtp
             Return False
         End If
 
-        ' If the session was removed after this slot was claimed, it is re-added before use.
+        ' If the session was removed after this slot was claimed, it is re-added before use. AddSession hands the slot
+        ' to the pool, so it is claimed back.
         If Not connected(key) Then
-            Await AddSession(key)
+            If Await AddSession(key) Then
+                semaphores(key).WaitOne()
+            End If
         End If
 
         Dim ex As Exception = Nothing

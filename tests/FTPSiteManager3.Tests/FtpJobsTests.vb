@@ -135,6 +135,28 @@ Public Class FtpJobsTests
         End Try
     End Sub
 
+    ' The server's certificate (trusted by servers/ftp.sh) names 127.0.0.1: reached as localhost, TLS and SSL refuse
+    ' it, while plain FTP, which has no certificate, still connects.
+    <Fact>
+    Public Sub RefusesACertificateThatDoesNotNameTheServer()
+        Dim frm As FormMain = Nothing
+        Try
+            frm = Start()
+            For Each auth In {AuthenticationType.NONE, AuthenticationType.TLS_EXPLICIT, AuthenticationType.TLS_IMPLICIT,
+                              AuthenticationType.SSL_EXPLICIT, AuthenticationType.SSL_IMPLICIT}
+                Dim con As DALSATIXHostingServer = Site(auth)
+                con.host = "localhost"
+                ' As EstablishConnection does, short of its message box.
+                Dim ftp As New MultiXceedFtp(frm)
+                ftp.SetConnection(con)
+                Assert.True((ftp.Connect().Key = 0) = (auth = AuthenticationType.NONE), auth.ToString())
+                ftp.Disconnect()
+            Next
+        Finally
+            TestSupport.StopProgram(frm)
+        End Try
+    End Sub
+
     <Fact>
     Public Sub BrowsesByEnteringGoingUpTheFolderComboAndBack()
         Dim name As String = RemoteTree("a/b/deep.txt", "a/top.txt")

@@ -316,6 +316,31 @@ Public Class SftpJobsTests
         End Try
     End Sub
 
+    ' A slot claimed for a copy loses its session before the copy runs (the options lowered the connections): the copy
+    ' gets a new session, succeeds, and leaves the slot free once.
+    <Fact>
+    Public Sub ACopyWhoseSlotWasRemovedBeforeItRanSucceeds()
+        Dim name As String = RemoteTree("readme.txt")
+        Dim target As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".txt")
+        Dim frm As FormMain = Start(2)
+        Try
+            Dim sftp As MultiXceedSFtp = Connect(frm, Site("/" & name))
+            ' Claimed as ReceiveFile claims it, then removed.
+            Assert.True(Field(Of Semaphore())(sftp, "semaphores")(1).WaitOne(0))
+            sftp.SetConnectionAmount(1).Wait()
+            Dim copy As Task(Of Boolean) = CType(GetType(MultiXceedSFtp).GetMethod("TransferFile", BindingFlags.Instance Or BindingFlags.NonPublic).
+                Invoke(sftp, New Object() {target, "readme.txt", FileEntry("readme.txt", target), 1, False, 0}), Task(Of Boolean))
+            Assert.True(copy.Result)
+            Assert.Equal("content of readme.txt", File.ReadAllText(target))
+            Assert.True(Field(Of Semaphore())(sftp, "semaphores")(1).WaitOne(0))
+            Assert.False(Field(Of Semaphore())(sftp, "semaphores")(1).WaitOne(0))
+        Finally
+            TestSupport.StopProgram(frm)
+            Directory.Delete(Remote(name), True)
+            File.Delete(target)
+        End Try
+    End Sub
+
     ' SFTP's abort lets the running copy end and starts no other.
     <Fact>
     Public Sub AbortEndsTheBatchAndTheSiteStaysUsable()

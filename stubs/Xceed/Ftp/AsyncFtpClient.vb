@@ -258,6 +258,8 @@ Namespace Ftp
                 ' Paths go to the server as given, ".." included.
                 .SanitizeTraversal = False
             End With
+            ' Without VerificationFlags.None, a certificate is accepted only when its chain and host name check out.
+            If Not _anyCertificate Then AddHandler f.ValidateCertificate, Sub(c, e) e.Accept = (e.PolicyErrors = System.Net.Security.SslPolicyErrors.None)
             f.LegacyLogger = AddressOf Trace
             _ftp = f
             f.Connect()

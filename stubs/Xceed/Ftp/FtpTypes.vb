@@ -23,6 +23,8 @@ Namespace Ftp
     Public Enum VerificationFlags
         ''' <summary>Any server certificate is accepted.</summary>
         None = 0
+        ''' <summary>The server certificate must chain to a root the machine trusts and name the host connected to.</summary>
+        VerifyServer = 1
     End Enum
 
     Public Enum FtpItemType
