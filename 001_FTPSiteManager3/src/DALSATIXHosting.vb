@@ -1,8 +1,8 @@
 Imports System.Net
 ''' <summary>
 ''' Fetches account websites or a trial hosting from the web service and keeps the results in
-''' m_servers. When the service reports failure, m_lastError holds its message. The trial fetch also
-''' stores the WebException text there.
+''' m_servers. When the service reports failure, m_lastError holds its message, and when it cannot be
+''' reached, the WebException text.
 ''' </summary>
 Public Class DALSATIXHosting
 
@@ -67,10 +67,13 @@ Public Class DALSATIXHosting
                 ' Open the stream using a StreamReader for easy access.
                 Dim reader As New System.IO.StreamReader(dataStream)
                 ' Read the content.
-                Dim responseFromServer As String = reader.ReadToEnd()
-
-                response.Close()
-                reader.Close()
+                Dim responseFromServer As String
+                Try
+                    responseFromServer = reader.ReadToEnd()
+                Finally
+                    response.Close()
+                    reader.Close()
+                End Try
 
                 Dim replaceRegex As Text.RegularExpressions.Regex
                 replaceRegex = New System.Text.RegularExpressions.Regex("\\[uU]([0-9A-Fa-f]{4})")
@@ -111,6 +114,7 @@ Public Class DALSATIXHosting
                     m_lastError = str
                 End If
             Catch ex As WebException
+                m_lastError = ex.Message
                 Return
             End Try
         Finally
@@ -153,10 +157,13 @@ Public Class DALSATIXHosting
                 ' Open the stream using a StreamReader for easy access.
                 Dim reader As New System.IO.StreamReader(dataStream)
                 ' Read the content.
-                Dim responseFromServer As String = reader.ReadToEnd()
-
-                response.Close()
-                reader.Close()
+                Dim responseFromServer As String
+                Try
+                    responseFromServer = reader.ReadToEnd()
+                Finally
+                    response.Close()
+                    reader.Close()
+                End Try
 
 
                 Dim replaceRegex As Text.RegularExpressions.Regex
@@ -171,7 +178,7 @@ Public Class DALSATIXHosting
                     For Each server As DALSATIXHostingServer In newservers
                         Dim found As Boolean = False
                         For Each srv As DALSATIXHostingServer In m_servers
-                            If server.domain = srv.domain And srv.type = ConnectionType.WEBSOLUTION Then
+                            If server.domain = srv.domain And srv.type = ConnectionType.TRIAL Then
                                 found = True
                                 srv.host = server.host
                                 srv.port = server.port

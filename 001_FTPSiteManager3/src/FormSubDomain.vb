@@ -79,7 +79,14 @@ Public Class FormSubDomain
         Dim response As WebResponse = request.GetResponse()
         datastream = response.GetResponseStream()
         Dim reader As New StreamReader(datastream)
-        Dim responseFromServer As String = reader.ReadToEnd()
+        Dim responseFromServer As String
+        Try
+            responseFromServer = reader.ReadToEnd()
+        Finally
+            reader.Close()
+            datastream.Close()
+            response.Close()
+        End Try
 
         Dim regR As New Regex("\\[uU]([0-9A-Fa-f]{4})")
 
@@ -96,15 +103,12 @@ Public Class FormSubDomain
             MsgBox(ResMan.GetString("RES_DOMAIN_SUCCESS"), MsgBoxStyle.Information)
         Else
             i = anArray.LocateTag("message")
-            Dim error_msg As String = anArray(i)
+            ' A reply with no message shows the error without one.
+            Dim error_msg As String = If(i = -1, "", anArray(i))
             error_msg = error_msg.Replace("""message"": ", "")
             error_msg = error_msg.Trim(""""c)
             MsgBox(ResMan.GetString("RES_DOMAIN_ERROR") & vbCrLf & vbCrLf & error_msg, MsgBoxStyle.Exclamation)
         End If
-
-        reader.Close()
-        datastream.Close()
-        response.Close()
 
     End Sub
 

@@ -73,12 +73,13 @@ Public Module Globals
                 ' Make the display name unique among the connections already stored.
                 Dim bHasConnection As Boolean = False
                 For j As Integer = 1 To nbOldCon
-                    Dim oldHost As RegistryKey = oGalleToKey.OpenSubKey("Connection" & CStr(j))
-                    If displayName = oldHost.GetValue("displayName") Then
-                        bHasConnection = True
-                        displayName = baseDisplayName & " (" & CStr(k) & ")"
-                        Exit For
-                    End If
+                    Using oldHost As RegistryKey = oGalleToKey.OpenSubKey("Connection" & CStr(j))
+                        If displayName = oldHost.GetValue("displayName") Then
+                            bHasConnection = True
+                            displayName = baseDisplayName & " (" & CStr(k) & ")"
+                            Exit For
+                        End If
+                    End Using
                 Next j
                 If Not bHasConnection Then
                     Exit For
@@ -98,16 +99,17 @@ Public Module Globals
             currentHost.SetValue("password", g_crypto.Encrypt(g_crypto.Decrypt(GetSetting("DALSATIX FTP Site Manager", "Connections\Connection" & CStr(i), "Password", ""),
                                        "DalsaTix.GalleTo.Globals"), "Password"))
 
-            ' CInt throws on a legacy entry with no Port, PassiveMode or UseFirewall. That ends
-            ' the conversion before the count is written.
-            currentHost.SetValue("port", CInt(GetSetting("DALSATIX FTP Site Manager", "Connections\Connection" & CStr(i), "Port", "")))
+            ' A legacy entry with no Port, PassiveMode or UseFirewall gets the defaults LoadConnections
+            ' uses for a missing value: port 21, passive mode and firewall on.
+            currentHost.SetValue("port", CInt(GetSetting("DALSATIX FTP Site Manager", "Connections\Connection" & CStr(i), "Port", "21")))
             currentHost.SetValue("type", CInt(ConnectionType.CUSTOM))
             currentHost.SetValue("username", GetSetting("DALSATIX FTP Site Manager", "Connections\Connection" & CStr(i), "Username", ""))
 
             currentHost.SetValue("localDir", GetSetting("DALSATIX FTP Site Manager", "Connections\Connection" & CStr(i), "LocalDir", ""))
-            currentHost.SetValue("passiveMode", CInt(GetSetting("DALSATIX FTP Site Manager", "Connections\Connection" & CStr(i), "PassiveMode", "")))
+            currentHost.SetValue("passiveMode", CInt(GetSetting("DALSATIX FTP Site Manager", "Connections\Connection" & CStr(i), "PassiveMode", "1")))
             currentHost.SetValue("startPage", GetSetting("DALSATIX FTP Site Manager", "Connections\Connection" & CStr(i), "StartPage", ""))
-            currentHost.SetValue("useFirewall", CInt(GetSetting("DALSATIX FTP Site Manager", "Connections\Connection" & CStr(i), "UseFirewall", "")))
+            currentHost.SetValue("useFirewall", CInt(GetSetting("DALSATIX FTP Site Manager", "Connections\Connection" & CStr(i), "UseFirewall", "1")))
+            currentHost.Close()
         Next i
 
         ' The count is written only after every entry is converted.
@@ -154,6 +156,7 @@ Public Module Globals
             ' An entry with no stored authType gets SFTP when its port is 22, and NONE (plain FTP)
             ' otherwise.
             newHost.authType = GetValue(currentKey, "authType", If(newHost.port = 22, AuthenticationType.SFTP, AuthenticationType.NONE))
+            currentKey.Close()
 
             Dim insertPos As Integer
             ' Finds the first entry whose uppercased name sorts after the new one, so the list
@@ -165,7 +168,7 @@ Public Module Globals
             If insertPos > g_connections.Count Then
                 g_connections.Add(newHost, newHost.displayName)
             Else
-                g_connections.Add(newHost, newHost.displayName & insertPos.ToString(), Before:=insertPos)
+                g_connections.Add(newHost, Before:=insertPos)
             End If
         Next i
     End Sub
@@ -273,9 +276,8 @@ Public Module Globals
         Try
             For i = 1 To g_ftpConfig.colTextExt.Count
                 Dim tmpStr As String = "." + g_ftpConfig.colTextExt.Item(i)
-                ' If the filename is shorter than the suffix, Mid throws. The Catch then returns
-                ' the default mode without testing the remaining extensions.
-                If Mid(filename, Len(filename) - Len(tmpStr) + 1) = tmpStr Then
+                ' Right gives the whole name when it is shorter than the suffix, so no match.
+                If Right(filename, Len(tmpStr)) = tmpStr Then
                     GetRepresentationType = RepresentationType.ASCII
                     Exit Function
                 End If

@@ -177,12 +177,12 @@ Public Class FormMainJobsTests
     <Fact>
     Public Sub StartShowsTheSavedSites()
         g_connections = New Collection
-        For Each name As String In {siteName & " b", siteName & " a"}
+        For Each name As String In {siteName & " a1", siteName & " b", siteName & " a"}
             g_connections.Add(New DALSATIXHostingServer With {.displayName = name, .host = "127.0.0.1", .port = 2121, .type = ConnectionType.CUSTOM}, name)
         Next
         SaveConnections()
         frm = TestSupport.StartProgram()
-        Assert.Equal({siteName & " a", siteName & " b"}, Items(frm.listServer).Where(Function(n) n.StartsWith(siteName)).ToArray())
+        Assert.Equal({siteName & " a", siteName & " a1", siteName & " b"}, Items(frm.listServer).Where(Function(n) n.StartsWith(siteName)).ToArray())
         Assert.False(Connected())
     End Sub
 
@@ -244,6 +244,23 @@ Public Class FormMainJobsTests
             ' The import runs once: a second start lists the site once.
             frm = TestSupport.StartProgram()
             Assert.Single(Items(frm.listServer).Where(Function(n) n = siteName))
+        Finally
+            DeleteSetting("DALSATIX FTP Site Manager", "Connections")
+        End Try
+    End Sub
+
+    ' An old entry with no port, passive mode or firewall setting is imported with the defaults of a saved site.
+    <Fact>
+    Public Sub OldSiteManagerSiteWithoutPortIsImported()
+        SaveSetting("DALSATIX FTP Site Manager", "Connections", "count", "1")
+        SaveSetting("DALSATIX FTP Site Manager", "Connections\Connection1", "EntryName", siteName)
+        g_connections = New Collection
+        SaveConnections()
+        Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\DALSATIX\GALLETO").SetValue("scannedFTP1Connections", False)
+        Try
+            frm = TestSupport.StartProgram()
+            Dim site As DALSATIXHostingServer = g_connections.Cast(Of DALSATIXHostingServer).Single(Function(s) s.displayName = siteName)
+            Assert.Equal({21, 1, 1}, {site.port, site.passiveMode, site.useFirewall})
         Finally
             DeleteSetting("DALSATIX FTP Site Manager", "Connections")
         End Try

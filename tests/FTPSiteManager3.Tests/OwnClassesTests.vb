@@ -50,7 +50,7 @@ Public Class OwnClassesTests
         LoadConnections()
         Dim site As DALSATIXHostingServer = g_connections.Cast(Of DALSATIXHostingServer).FirstOrDefault(Function(s) s.displayName = name)
         If site IsNot Nothing Then
-            ' LoadConnections keys some entries by name and position, so the site is removed by its index.
+            ' LoadConnections keys only some entries by name, so the site is removed by its index.
             g_connections.Remove(g_connections.Cast(Of DALSATIXHostingServer).ToList().IndexOf(site) + 1)
             SaveConnections()
         End If

@@ -159,6 +159,19 @@ Public Class VendorServicesTests
         End Using
     End Sub
 
+    ' A trial fetched again updates its entry, and one with a website's domain is listed beside that website.
+    <Fact>
+    Public Sub TrialIsMergedWithTrialsOnly()
+        Dim serial As String = NewName(), key As String = NewName(), code As String = NewName()
+        AddToStandIn("account/" & serial & "/" & key, "domain=same.example&username=webuser&password=wp&host=127.0.0.1")
+        AddToStandIn("trial/" & code, "domain=same.example&username=trialuser&password=tp&host=127.0.0.1")
+        Dim lms As New DALSATIXHosting(serial, key)
+        lms.FetchWebSolutions()
+        lms.FetchDemoHosting(code)
+        lms.FetchDemoHosting(code)
+        Assert.Equal({"webuser", "trialuser"}, lms.m_servers.Cast(Of DALSATIXHostingServer).Select(Function(s) s.username))
+    End Sub
+
     <Fact>
     Public Sub UnknownTrialCodeShowsTheServersMessage()
         Dim server As New DALSATIXHostingServer With {.type = ConnectionType.TRIAL}
