@@ -63,14 +63,19 @@ Partial Public Class FormMain
                 Dim pathToDraw As New Drawing2D.GraphicsPath
                 ' The path spans 0 to 254 so its outline stays inside the 255-pixel bitmap.
                 AddRoundRect(pathToDraw, 0, 0, 254, 254, 15)
-                g.FillPath(New SolidBrush(Color.FromArgb(239, 246, 253)), pathToDraw)
-                g.DrawPath(New Pen(Color.FromArgb(139, 160, 188)), pathToDraw)
+                Using brush As New SolidBrush(Color.FromArgb(239, 246, 253)), pen As New Pen(Color.FromArgb(139, 160, 188))
+                    g.FillPath(brush, pathToDraw)
+                    g.DrawPath(pen, pathToDraw)
+                End Using
 
                 Try
                     ' If drawing fails, the item still gets the empty rounded frame.
                     g.DrawImage(biPrj, rectBitmap.X + 10, rectBitmap.Y + 10, rectBitmap.Width, rectBitmap.Height)
                 Catch
                 End Try
+                g.Dispose()
+                pathToDraw.Dispose()
+                biPrj.Dispose()
 
                 ImageListBrowse.Images.Add(bitmapToDraw)
                 Dim fiPrj As New FileInfo(projectFile)

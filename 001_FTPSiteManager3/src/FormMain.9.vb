@@ -55,9 +55,11 @@ Partial Public Class FormMain
             Dim roundRectPath As New GraphicsPath
             ' Drawing to 254 rather than 255 keeps the one-pixel outline inside the bitmap.
             AddRoundRect(roundRectPath, 0, 0, 254, 254, 15)
-            g.FillPath(New SolidBrush(Color.FromArgb(239, 246, 253)), roundRectPath)
+            Using brush As New SolidBrush(Color.FromArgb(239, 246, 253)), pen As New Pen(Color.FromArgb(139, 160, 188))
+                g.FillPath(brush, roundRectPath)
 
-            g.DrawPath(New Pen(Color.FromArgb(139, 160, 188)), roundRectPath)
+                g.DrawPath(pen, roundRectPath)
+            End Using
             Try
                 ' The 10-pixel offset centres the 235x235 fit box on the 255x255 canvas (10 + 235
                 ' + 10 = 255).
@@ -65,6 +67,9 @@ Partial Public Class FormMain
 
             Catch
             End Try
+            g.Dispose()
+            roundRectPath.Dispose()
+            sSourceImage.Dispose()
             ImageListRecent.Images.Add(bmpThumbnail)
 
             Dim prjInfo As New System.IO.FileInfo(strPrj)
@@ -76,8 +81,6 @@ Partial Public Class FormMain
             lvItem.Tag = strPrj
             ' This index is right only because this item's thumbnail was the last image added.
             lvItem.ImageIndex = ImageListRecent.Images.Count - 1
-
-            i += 1
         Next
         Dim maxNbMc As Integer = projects.GetNbHistoryFilesMC()
         For i = 0 To maxNbMc
@@ -104,14 +107,19 @@ Partial Public Class FormMain
             g = Graphics.FromImage(bmpThumbnail)
             Dim roundRectPath As New GraphicsPath
             AddRoundRect(roundRectPath, 0, 0, 254, 254, 15)
-            g.FillPath(New SolidBrush(Color.FromArgb(239, 246, 253)), roundRectPath)
+            Using brush As New SolidBrush(Color.FromArgb(239, 246, 253)), pen As New Pen(Color.FromArgb(139, 160, 188))
+                g.FillPath(brush, roundRectPath)
 
-            g.DrawPath(New Pen(Color.FromArgb(139, 160, 188)), roundRectPath)
+                g.DrawPath(pen, roundRectPath)
+            End Using
             Try
                 g.DrawImage(sSourceImage, bmpRect.X + 10, bmpRect.Y + 10, bmpRect.Width, bmpRect.Height)
 
             Catch
             End Try
+            g.Dispose()
+            roundRectPath.Dispose()
+            sSourceImage.Dispose()
             ImageListRecent.Images.Add(bmpThumbnail)
 
             Dim prjInfo As New System.IO.FileInfo(strPrj)
@@ -121,8 +129,6 @@ Partial Public Class FormMain
             lvItem.ToolTipText = prjInfo.FullName
             lvItem.Tag = strPrj
             lvItem.ImageIndex = ImageListRecent.Images.Count - 1
-
-            i += 1
         Next
         ListViewRecent.EndUpdate()
         If ListViewRecent.Items.Count > 0 Then ListViewRecent.Items(0).Selected = True
@@ -168,7 +174,7 @@ Partial Public Class FormMain
             Return ""
         End If
         ' A leading ".\" in the start page is relative to the project file's folder.
-        startPage = startPage.Replace(".\", prjDir & "\")
+        If startPage.StartsWith(".\") Then startPage = prjDir & "\" & startPage.Substring(2)
 
         Dim pageInfo As New System.IO.FileInfo(startPage)
         Dim pureName As String = Mid(pageInfo.Name, 1, Len(pageInfo.Name) - Len(pageInfo.Extension))
@@ -222,6 +228,7 @@ Partial Public Class FormMain
                 End While
                 sr.Close()
             Catch ex As System.Exception
+                sr.Close()
                 Return ""
             End Try
         Else
@@ -238,6 +245,7 @@ Partial Public Class FormMain
                 sr.Close()
 
             Catch ex As System.Exception
+                sr.Close()
                 Return ""
             End Try
         End If
@@ -535,7 +543,7 @@ Partial Public Class FormMain
         If boolOpenConnection = False Then
             MsgBox(ResMan.GetString("noProjectFTP"), MsgBoxStyle.Exclamation)
         Else
-            RibbonFile.CurrentTabPage = RibbonTabConnection
+            If Not CurrentlyConnected() Then RibbonFile.CurrentTabPage = RibbonTabConnection
             BackstageView1.Hide()
             If g_connections.Count = 0 Then AddConnection(True)
         End If

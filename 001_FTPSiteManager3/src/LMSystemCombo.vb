@@ -7,8 +7,8 @@ Public Class LMSystemCombo
     End Enum
 
     ''' <summary>
-    ''' Path-step entries get levels past FOLDER (1 plus their depth), so a level also sets indent
-    ''' depth and how ChangeToParentDir climbs.
+    ''' Path-step entries get levels past FOLDER (FOLDER plus their depth), so a level also sets
+    ''' indent depth and how ChangeToParentDir climbs.
     ''' </summary>
     Public Enum LM_ENTRY_LEVEL
         DESKTOP
@@ -170,10 +170,10 @@ Public Class LMSystemCombo
 
                     Me.ComboBox1.Items.Add(New LMSystemComboItem(strPath, driveImgIndex, LM_ENTRY_LEVEL.COMPUTER, myDrivesPath & strEntry))
 
-                    If (Not m_currentDir Is Nothing) AndAlso m_currentDir.StartsWith(myDrivesPath & strEntry) Then
+                    If (Not m_currentDir Is Nothing) AndAlso m_currentDir.StartsWith(myDrivesPath & strEntry & "\") Then
                         ' The rest of the path starts and ends with "\", so the split has empty
                         ' first and last parts. "\a\b\" gives {"", "a", "b", ""} and adds "...\a\"
-                        ' then "...\a\b\".
+                        ' then "...\a\b\", at levels 4 and 5.
                         Dim pathBrdns() As String = m_currentDir.Substring((myDrivesPath & strEntry).Length).Split("\")
                         Dim newPath As String = myDrivesPath & strEntry & "\"
                         Dim j As Int32
@@ -181,7 +181,7 @@ Public Class LMSystemCombo
                             newPath = FixDirBackSlash(newPath + pathBrdns(j))
 
                             driveImgIndex = GetBitmap(newPath, strPath)
-                            Me.ComboBox1.Items.Add(New LMSystemComboItem(strPath, driveImgIndex, CType(1 + j, LM_ENTRY_LEVEL), newPath))
+                            Me.ComboBox1.Items.Add(New LMSystemComboItem(strPath, driveImgIndex, CType(LM_ENTRY_LEVEL.FOLDER + j, LM_ENTRY_LEVEL), newPath))
                         Next
                     End If
                 End If
@@ -193,7 +193,9 @@ Public Class LMSystemCombo
         End While
 
         Try
-            myDrivesPath = CType(Microsoft.Win32.Registry.LocalMachine.OpenSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion\Explorer\Shell Folders", False).GetValue("Common Desktop") + "\", String)
+            Using shellFolders As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion\Explorer\Shell Folders", False)
+                myDrivesPath = CType(shellFolders.GetValue("Common Desktop") + "\", String)
+            End Using
             ' A new pattern restarts the enumeration, this time over the all-users desktop. Without
             ' one (Mono has none), strEntry stays "" and the loop below is skipped.
             strEntry = Dir(myDrivesPath & "*.*", FileAttribute.Directory)
@@ -208,14 +210,14 @@ Public Class LMSystemCombo
 
                     Me.ComboBox1.Items.Add(New LMSystemComboItem(strPath, driveImgIndex, LM_ENTRY_LEVEL.COMPUTER, myDrivesPath & strEntry))
 
-                    If (Not m_currentDir Is Nothing) AndAlso m_currentDir.StartsWith(myDrivesPath & strEntry) Then
+                    If (Not m_currentDir Is Nothing) AndAlso m_currentDir.StartsWith(myDrivesPath & strEntry & "\") Then
                         Dim pathBrdns() As String = m_currentDir.Substring((myDrivesPath & strEntry).Length).Split("\")
                         Dim newPath As String = myDrivesPath & strEntry & "\"
                         For driveIndex = 1 To UBound(pathBrdns) - 1
                             newPath = FixDirBackSlash(newPath + pathBrdns(driveIndex))
 
                             driveImgIndex = GetBitmap(newPath, strPath)
-                            Me.ComboBox1.Items.Add(New LMSystemComboItem(strPath, driveImgIndex, CType(1 + driveIndex, LM_ENTRY_LEVEL), newPath))
+                            Me.ComboBox1.Items.Add(New LMSystemComboItem(strPath, driveImgIndex, CType(LM_ENTRY_LEVEL.FOLDER + driveIndex, LM_ENTRY_LEVEL), newPath))
                         Next
                     End If
                 End If
@@ -240,7 +242,7 @@ Public Class LMSystemCombo
         Dim maxRecurse As Int32
         ' If no Documents steps are added this stays 1, so drives start right after My Computer.
         maxRecurse = 1
-        If Me.ComboBox1.SelectedIndex = -1 And (Not m_currentDir Is Nothing) AndAlso m_currentDir.StartsWith(Environment.GetFolderPath(Environment.SpecialFolder.Personal)) Then
+        If Me.ComboBox1.SelectedIndex = -1 And (Not m_currentDir Is Nothing) AndAlso m_currentDir.StartsWith(Environment.GetFolderPath(Environment.SpecialFolder.Personal) + "\") Then
             drivesBrdns = m_currentDir.Substring(Environment.GetFolderPath(Environment.SpecialFolder.Personal).Length).Split("\")
 
             newDrivePath = Environment.GetFolderPath(Environment.SpecialFolder.Personal) + "\"
@@ -252,7 +254,7 @@ Public Class LMSystemCombo
                 ' Inserted right after My Documents at index 1. The loop leaves maxRecurse at the
                 ' step count plus one.
                 Me.ComboBox1.Items.Insert(1 + maxRecurse, _
-                    New LMSystemComboItem(strPath, driveImgIndex, CType(1 + maxRecurse, LM_ENTRY_LEVEL), newDrivePath))
+                    New LMSystemComboItem(strPath, driveImgIndex, CType(LM_ENTRY_LEVEL.FOLDER + maxRecurse, LM_ENTRY_LEVEL), newDrivePath))
             Next
         End If
 
@@ -279,7 +281,7 @@ Public Class LMSystemCombo
             If Me.ComboBox1.SelectedIndex = -1 And m_currentDir <> "" Then
                 ' Matches the drive root, such as "C:\" or "/", but not the root itself. "C:\a\b\"
                 ' leaves "a\b\", split to {"a", "b", ""}, the loop stops at the trailing empty part,
-                ' and the steps get levels 3 and 4.
+                ' and the steps get levels 4 and 5.
                 If UCase(Mid(m_currentDir, 1, Len(strHdEntry))) = strHdEntry And UCase(m_currentDir) <> strHdEntry Then
                     Dim subpathBrdns() As String = m_currentDir.Substring(Len(strHdEntry)).Split("\")
                     Dim newSubDrivePath As String = strHdEntry
@@ -293,7 +295,7 @@ Public Class LMSystemCombo
                         driveImgIndex = GetBitmap(newSubDrivePath, strPath)
 
                         Me.ComboBox1.Items.Insert(3 + driveCnt, _
-                            New LMSystemComboItem(strPath, driveImgIndex, CType(3 + brdnsCnt, LM_ENTRY_LEVEL), newSubDrivePath))
+                            New LMSystemComboItem(strPath, driveImgIndex, CType(LM_ENTRY_LEVEL.FOLDER + 1 + brdnsCnt, LM_ENTRY_LEVEL), newSubDrivePath))
                         driveCnt = driveCnt + 1
                     Next
                 End If

@@ -6,14 +6,15 @@ Public Class RecentWCProjects
     ''' </summary>
     Public Function GetNbHistoryFiles() As Integer
         Dim res As Integer = 0
-        Dim reg As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\DALSATIX\Web Creator Pro 6\HistoriqueFichiers", True)
+        Using reg As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\DALSATIX\Web Creator Pro 6\HistoriqueFichiers", True)
 
-        If reg Is Nothing = False Then
-            For i As Integer = 1 To 20
-                If CStr(reg.GetValue("Fichier" & i, "")) = "" Then Return res
-                res += 1
-            Next
-        End If
+            If reg Is Nothing = False Then
+                For i As Integer = 1 To 20
+                    If CStr(reg.GetValue("Fichier" & i, "")) = "" Then Return res
+                    res += 1
+                Next
+            End If
+        End Using
         Return res
     End Function
 
@@ -25,21 +26,24 @@ Public Class RecentWCProjects
         Dim reg As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\DALSATIX\Web Creator Pro 6\HistoriqueFichiers", True)
 
         If reg Is Nothing = True Then Return ""
-        Return CStr(reg.GetValue("Fichier" & index + 1, ""))
+        Using reg
+            Return CStr(reg.GetValue("Fichier" & index + 1, ""))
+        End Using
     End Function
     ''' <summary>
     ''' Same rule as GetNbHistoryFiles, under the Mobile Creator key.
     ''' </summary>
     Public Function GetNbHistoryFilesMC() As Integer
         Dim res As Integer = 0
-        Dim reg As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\DALSATIX\Mobile Creator 1\HistoriqueFichiers", True)
+        Using reg As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\DALSATIX\Mobile Creator 1\HistoriqueFichiers", True)
 
-        If reg Is Nothing = False Then
-            For i As Integer = 1 To 20
-                If CStr(reg.GetValue("Fichier" & i, "")) = "" Then Return res
-                res += 1
-            Next
-        End If
+            If reg Is Nothing = False Then
+                For i As Integer = 1 To 20
+                    If CStr(reg.GetValue("Fichier" & i, "")) = "" Then Return res
+                    res += 1
+                Next
+            End If
+        End Using
         Return res
     End Function
 
@@ -47,6 +51,8 @@ Public Class RecentWCProjects
         Dim reg As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\DALSATIX\Mobile Creator 1\HistoriqueFichiers", True)
 
         If reg Is Nothing = True Then Return ""
-        Return CStr(reg.GetValue("Fichier" & index + 1, ""))
+        Using reg
+            Return CStr(reg.GetValue("Fichier" & index + 1, ""))
+        End Using
     End Function
 End Class

@@ -221,6 +221,28 @@ Public Class OwnClassesTests
     End Function
 
     <Fact>
+    Public Sub LocalComboParentCommandGoesUpOneFolder()
+        Dim desktop As String = Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory)
+        Dim name As String = "own" & Guid.NewGuid().ToString("N").Substring(0, 8)
+        Directory.CreateDirectory(Path.Combine(desktop, name, "sub"))
+        Dim frm As FormMain = TestSupport.StartProgram()
+        Try
+            Dim parentOf = Function(folder As String) TestSupport.OnUi(frm, Function()
+                                                                             frm.LmSystemCombo1.CurrentDir = folder
+                                                                             frm.LmSystemCombo1.ChangeToParentDir()
+                                                                             Return frm.LmSystemCombo1.CurrentDir
+                                                                         End Function)
+            ' A folder on the drive goes up to the drive's root, a desktop folder's subfolder up to that folder (the
+            ' combo joins desktop folders with "\").
+            Assert.Equal("/", parentOf("/tmp"))
+            Assert.Equal(desktop & "\" & name & "\", parentOf(desktop & "\" & name & "\sub"))
+        Finally
+            TestSupport.StopProgram(frm)
+            Directory.Delete(Path.Combine(desktop, name), True)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub LocalFileOpensWithTheDesktopsOpener()
         Dim folder As String = NewFolder()
         Dim file As String = Path.Combine(folder, "notes.txt")
@@ -341,9 +363,35 @@ Public Class OwnClassesTests
             Assert.True(TestSupport.WaitUntil(Function() Connected(frm)))
         Finally
             TestSupport.StopProgram(frm)
+            ' Under Mono the program's closing of its own key to the history ends this one too.
+            history = Registry.CurrentUser.CreateSubKey("Software\DALSATIX\Web Creator Pro 6\HistoriqueFichiers")
             If previous Is Nothing Then history.DeleteValue("Fichier1", False) Else history.SetValue("Fichier1", previous)
             ForgetSite(name)
             Directory.Delete(Path.GetDirectoryName(project), True)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub RecentProjectsOfBothHistoriesAreAllListed()
+        Dim projects As String() = Enumerable.Range(0, 4).Select(Function(i) NewProject(NewName())).ToArray()
+        ' Two projects in the website builder's history, two in the mobile one's.
+        Dim histories = Function() {Registry.CurrentUser.CreateSubKey("Software\DALSATIX\Web Creator Pro 6\HistoriqueFichiers"),
+                                    Registry.CurrentUser.CreateSubKey("Software\DALSATIX\Mobile Creator 1\HistoriqueFichiers")}
+        Dim previous As Object() = Enumerable.Range(0, 4).Select(Function(i) histories()(i \ 2).GetValue("Fichier" & (i Mod 2 + 1))).ToArray()
+        For i As Integer = 0 To 3
+            histories()(i \ 2).SetValue("Fichier" & (i Mod 2 + 1), projects(i))
+        Next
+        Dim frm As FormMain = TestSupport.StartProgram()
+        Try
+            Dim listed As String() = TestSupport.OnUi(frm, Function() frm.ListViewRecent.Items.Cast(Of ListViewItem).Select(Function(i) CStr(i.Tag)).ToArray())
+            Assert.All(projects, Sub(p) Assert.Contains(p, listed))
+        Finally
+            TestSupport.StopProgram(frm)
+            ' Opened anew: under Mono the program's closing of its own keys ends the others to the same history.
+            For i As Integer = 0 To 3
+                If previous(i) Is Nothing Then histories()(i \ 2).DeleteValue("Fichier" & (i Mod 2 + 1), False) Else histories()(i \ 2).SetValue("Fichier" & (i Mod 2 + 1), previous(i))
+                Directory.Delete(Path.GetDirectoryName(projects(i)), True)
+            Next
         End Try
     End Sub
 

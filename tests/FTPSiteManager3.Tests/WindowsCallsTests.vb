@@ -42,6 +42,8 @@ Public Class WindowsCallsTests
             Assert.Equal({"; website builder", "[connection]", "DisplayName=" & name, "RemoteFolder=/", "", "[Publish]", "Mode=1"}, File.ReadAllLines(ini))
         Finally
             TestSupport.StopProgram(frm)
+            ' Under Mono the program's closing of its own key to the history ends this one too.
+            history = Registry.CurrentUser.CreateSubKey("Software\DALSATIX\Web Creator Pro 6\HistoriqueFichiers")
             If previous Is Nothing Then history.DeleteValue("Fichier1", False) Else history.SetValue("Fichier1", previous)
             Directory.Delete(project, True)
         End Try
