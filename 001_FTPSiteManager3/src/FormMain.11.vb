@@ -317,6 +317,8 @@ Partial Public Class FormMain
 
         ' A user abort fails silently, and only other failures are reported.
         If result = False And multiXceed.Aborted = False Then MsgBox(ResMan.GetString("DownloadFailed") & " " & executeDE.filename, MsgBoxStyle.Exclamation, "")
+        ' Only a downloaded file is opened: a failed or aborted one would open a missing or stale copy.
+        If result Then m_util.ShellExecuteA("", executeDE.fullpath)
 
         ' Aborted is cleared so the next operation does not start out aborted.
         If multiXceed.Aborted Or result = False Then multiXceed.Aborted = False

@@ -104,7 +104,10 @@ Partial Public Class FormMain
                                     icl += 1
                                 End If
                             Else
+                                ' A match on the last server item ends the walk.
                                 If icl = i - 1 Then
+                                    n = i + 1
+                                    m = j + 1
                                 Else
                                     icl += 1
                                 End If
@@ -118,9 +121,13 @@ Partial Public Class FormMain
                             End If
 
 
+                        ElseIf remoteSorter.Compare(lvi, lviSelect) > 0 AndAlso icls < j - 1 Then
+                            ' The local item sorts first, so the server lacks it: only the local
+                            ' cursor moves on.
+                            icls += 1
                         Else
-                            ' If the names differ, the server item is taken as missing locally and
-                            ' selected. Only the server cursor moves on.
+                            ' Otherwise the server item sorts first (or the local list has ended),
+                            ' so it is missing locally and selected. Only the server cursor moves on.
                             lvi.Selected = True
 
                             If icl = i - 1 Then
@@ -258,6 +265,8 @@ Partial Public Class FormMain
                             End If
                         Else
                             If icl = i - 1 Then
+                                n = i + 1
+                                m = j + 1
                             Else
                                 icl += 1
                             End If
@@ -268,6 +277,8 @@ Partial Public Class FormMain
                             End If
                         End If
 
+                    ElseIf localSorter.Compare(lvi, lviSelect) > 0 AndAlso icls < j - 1 Then
+                        icls += 1
                     Else
                         lvi.Selected = True
                         If icl = i - 1 Then

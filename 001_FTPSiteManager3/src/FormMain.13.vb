@@ -287,7 +287,6 @@ Partial Public Class FormMain
             If showMsgs Then Me.FtpOperationInProgress = False
             If showMsgs Then CheckControlContext()
         End Try
-        EstablishConnection = True
     End Function
 
 

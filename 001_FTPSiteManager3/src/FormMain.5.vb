@@ -258,6 +258,8 @@ Partial Public Class FormMain
             m_frmProgress.chkCloseWhenDone.Visible = False
             FtpOperationInProgress = True
             TransferInProgress = True
+            ' StartExecute opens the file once its download has succeeded.
+            Exit Sub
         Else
             file_full = de.fullpath
         End If

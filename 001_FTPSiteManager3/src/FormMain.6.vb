@@ -16,6 +16,12 @@ Partial Public Class FormMain
     ''' without comparison.
     ''' </summary>
     Private Function CheckOverwritesDownload(ByVal root As String, ByVal path As String, ByRef renames As Dictionary(Of String, String), ByVal local As Boolean) As Boolean
+        ' A worker thread hands the whole walk to the window's thread, as CheckControlContext does:
+        ' the dialogs, labels and cursor below belong to it.
+        If InvokeRequired Then
+            Dim names As Dictionary(Of String, String) = renames
+            Return CBool(Invoke(New Func(Of Boolean)(Function() CheckOverwritesDownload(root, path, names, local))))
+        End If
         Dim contents As List(Of LMRemoteFile) = multiXceed.GetFolderContents(path)
         ' Retry asks for the listing again. Abort stops everything. Ignore skips only this folder,
         ' so none of its contents are queued.

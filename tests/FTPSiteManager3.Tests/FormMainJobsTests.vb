@@ -344,6 +344,8 @@ Public Class FormMainJobsTests
             LocalFile(n, "local " & n)
         Next
         ServerFile("a.txt", "server a.txt")
+        ' Only the server has 0.txt, which sorts before a.txt: a.txt, which both have, is not sent again.
+        ServerFile("0.txt", "server 0.txt")
         ServerFile("z.txt", "server z.txt")
         StartWithSite()
         Connect()
@@ -354,10 +356,15 @@ Public Class FormMainJobsTests
         Assert.Equal("local c.txt", ServerText("c.txt"))
         Assert.Equal("server a.txt", ServerText("a.txt"))
 
+        ' Only the local folder has 00.txt, which sorts before a.txt: a.txt is not fetched again.
+        LocalFile("00.txt", "local 00.txt")
+        Press(frm.contextualBoutonRefreshLocal)
+        Assert.True(TestSupport.WaitUntil(Function() Items(frm.listLocal).Contains("00.txt")))
         Press(frm.UpdateLocalFilesButton)
         FinishTransfer()
         WaitIdle()
         Assert.Equal("server z.txt", File.ReadAllText(Path.Combine(localDir, "z.txt")))
+        Assert.Equal("server 0.txt", File.ReadAllText(Path.Combine(localDir, "0.txt")))
         Assert.Equal("local a.txt", File.ReadAllText(Path.Combine(localDir, "a.txt")))
     End Sub
 
@@ -534,6 +541,16 @@ Public Class FormMainJobsTests
         Assert.True(TestSupport.WaitUntil(Function() File.Exists(opened)))
         Assert.Equal("late", File.ReadAllText(File.ReadAllText(opened)))
         WaitIdle()
+        ' A file gone from the server since the list was read fails to download and is not opened.
+        File.Delete(opened)
+        File.Move(Path.Combine(serverDir, "later.txt"), Path.Combine(serverDir, "moved.txt"))
+        SelectItems(frm.listServer, "later.txt")
+        Press(frm.contextualBoutonExecuteServer)
+        Assert.StartsWith(ResMan.GetString("DownloadFailed"), TestSupport.AnswerMessageBox(DialogResult.OK))
+        FinishTransfer()
+        WaitIdle()
+        Assert.False(TestSupport.WaitUntil(Function() File.Exists(opened), 3000))
+        File.Move(Path.Combine(serverDir, "moved.txt"), Path.Combine(serverDir, "later.txt"))
 
         SelectItems(frm.listServer, "pages", "later.txt")
         Press(frm.contextualBoutonDeleteServer)

@@ -129,6 +129,8 @@ Public Class FtpJobsTests
             Assert.Equal(2, result.Key)
             Assert.Contains("530", result.Value)
             Assert.False(ftp.IsConnected)
+            ' A connection that fails with an error (here no site: a name the saved sites lack) is no success.
+            Assert.False(TestSupport.OnUi(frm, Function() frm.EstablishConnection(Nothing, False)))
         Finally
             TestSupport.StopProgram(frm)
             Directory.Delete(Remote(name), True)
