@@ -277,16 +277,20 @@ Partial Public Class FormMain
             End If
 
         Catch When m_abortBatch
+            ' A failure leaves with the value set so far: False until the connection is made.
+            Exit Function
         Catch ex As Exception
             ' Exceptions thrown while m_abortBatch is set are caught silently above; only the
             ' others reach this box.
             If showMsgs Then MsgBox(ResMan.GetString("ExceptionMsg") & vbCrLf & ex.Message, MsgBoxStyle.Critical, "")
+            Exit Function
         Finally
 
             Cursor = Me.DefaultCursor
             If showMsgs Then Me.FtpOperationInProgress = False
             If showMsgs Then CheckControlContext()
         End Try
+        EstablishConnection = True
     End Function
 
 
