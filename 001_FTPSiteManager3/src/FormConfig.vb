@@ -52,6 +52,13 @@ Friend Class FormConfig
             End If
         End If
 
+        Dim maxFileSize As Long
+        If Not Long.TryParse(txtMaxFileSize.Text, maxFileSize) Then
+            'Blank or non-numeric maximum file size
+            MsgBox("Enter a number for the maximum file size.", MsgBoxStyle.Exclamation)
+            Exit Sub
+        End If
+
         'Then, make changes
 
         'Default transfer mode
@@ -77,8 +84,8 @@ Friend Class FormConfig
         'Firewall address
         g_ftpConfig.firewallAddress = txtFirewallAddress.Text
 
-        'Firewall port
-        g_ftpConfig.firewallPort = CShort(CInt(txtFirewallPort.Text))
+        'Firewall port (an invalid one is left out: it is checked above only when the firewall is used)
+        If ValidatePort(txtFirewallPort.Text) Then g_ftpConfig.firewallPort = CShort(CInt(txtFirewallPort.Text))
 
         'Firewall username
         g_ftpConfig.firewallUsername = txtUsername.Text
@@ -87,7 +94,7 @@ Friend Class FormConfig
         g_ftpConfig.firewallPassword = txtPassword.Text
 
         'Maximum file size
-        g_ftpConfig.warningFileSize = CLng(txtMaxFileSize.Text)
+        g_ftpConfig.warningFileSize = maxFileSize
 
         'Confirm on disconnect
         If chkConfirmDisconnect.Checked = True Then

@@ -339,6 +339,7 @@ Public Class FormConnection
                         m_server.DeepCopy(frm.ListView1.SelectedItems.Item(0).Tag)
                         FillControls()
                     End If
+                    frm.Dispose()
                 End If
 
             Else
@@ -382,6 +383,7 @@ Public Class FormConnection
             Me.m_server.DeepCopy(frm.m_server)
             FillControls()
         End If
+        frm.Dispose()
     End Sub
 
     ''' <summary>

@@ -68,6 +68,7 @@ Partial Class FormImportedConnections
         'ButOK
         '
         resources.ApplyResources(Me.ButOK, "ButOK")
+        Me.ButOK.Enabled = False
         Me.ButOK.Name = "ButOK"
         '
         'ButQuit

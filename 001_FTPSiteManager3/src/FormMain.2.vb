@@ -14,8 +14,8 @@ Partial Public Class FormMain
         RibbonLicenser.LicenseKey = "XXXX-XXXX-XXXX-XXXX-XXXX-XXXX-XXXX-XXXX"
 
         Dim s As String
+        Dim fd As Integer
         Try
-            Dim fd As Integer
             fd = FreeFile()
             FileOpen(fd, Application.StartupPath & "\FTPSiteManager3.INI", OpenMode.Input, OpenAccess.Read, OpenShare.Shared)
             s = ""
@@ -25,6 +25,10 @@ Partial Public Class FormMain
             ' yields its last five characters.
             m_lang = Mid$(s, 6)
         Catch
+        Finally
+            ' Closed whether the read worked or not. FreeFile gives 1 or more: FileClose(0) would
+            ' close every open file.
+            If fd > 0 Then FileClose(fd)
         End Try
 
         ' Outside the Try, so a name that CultureInfo rejects stops the form from being created. A
@@ -323,7 +327,9 @@ Partial Public Class FormMain
             Try
                 ' Any failure reading the common desktop is ignored, and the user's own desktop
                 ' entries are still shown.
-                Dim path2 As String = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion\Explorer\Shell Folders").GetValue("Common Desktop") + "\"
+                Dim shellFolders As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion\Explorer\Shell Folders")
+                Dim path2 As String = shellFolders.GetValue("Common Desktop") + "\"
+                shellFolders.Close()
                 GetLocalFiles(colFiles, path2, True)
             Catch
             End Try
@@ -386,6 +392,7 @@ Partial Public Class FormMain
                 GetFileType = ResMan.GetString("UnknownExtension").Replace("ZZZ", UCase(Mid(extension, 2)))
             Else
                 classname = registryval.GetValue(Nothing)
+                registryval.Close()
                 ' A string compared with Nothing also matches "", so an empty default value counts
                 ' as unknown.
                 If classname = Nothing Then
@@ -399,6 +406,7 @@ Partial Public Class FormMain
                         GetFileType = Nothing
                     Else
                         GetFileType = registryval.GetValue(Nothing)
+                        registryval.Close()
                     End If
                 End If
             End If

@@ -279,8 +279,9 @@ Partial Public Class FormMain
     'Permet de savoir si le changement de dossier est un Backspace ou pas
     Private Sub LmSystemCombo1_SelectionChanging(ByVal newSelection As String, ByRef cancel As Boolean) Handles LmSystemCombo1.SelectionChanging
         ' A back navigation sets _backed so its own change is not pushed again; the flag only
-        ' lasts for one change.
-        If Not _backed Then
+        ' lasts for one change. A cancelled change takes its push back off.
+        Dim pushed As Boolean = Not _backed
+        If pushed Then
             _lastFolder.Push(LmSystemCombo1.CurrentDir)
         Else
             _backed = False
@@ -309,6 +310,7 @@ Partial Public Class FormMain
                            ResMan.GetString("RemovableMedia") + vbCrLf + ResMan.GetString("NetworkDrive"),
                            MsgBoxStyle.Exclamation)
                     cancel = True
+                    If pushed Then _lastFolder.Pop()
                     Exit Sub
                 End Try
         End Select
@@ -324,6 +326,7 @@ Partial Public Class FormMain
             MsgBox(ResMan.GetString("ChrDirFailed"), MsgBoxStyle.Exclamation)
             'Abandonne si le répertoire n'existe pas
             cancel = True
+            If pushed Then _lastFolder.Pop()
         End Try
 
     End Sub
@@ -391,7 +394,7 @@ Partial Public Class FormMain
         Dim selectedConnectionText As String
         Dim selectedConnection As DALSATIXHostingServer
 
-        If listServer.SelectedItems IsNot Nothing Then
+        If listServer.SelectedItems.Count > 0 Then
             Dim selectedItem As ListViewItem = listServer.SelectedItems.Item(0)
             selectedConnectionText = selectedItem.Text
             selectedConnection = getConnectionFromDisplayName(selectedConnectionText)

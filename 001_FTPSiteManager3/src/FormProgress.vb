@@ -120,7 +120,10 @@ Public Class FormProgress
         stringformat = New StringFormat(StringFormatFlags.NoWrap)
         stringformat.Trimming = StringTrimming.EllipsisPath
 
-        e.Graphics.DrawString(ExtractFilename(lblFilename.Text), lblFilename.Font, New SolidBrush(lblFilename.ForeColor), New RectangleF(lblFilename.Left, lblFilename.Top, lblFilename.Width, lblFilename.Height), stringformat)
+        Using brush As New SolidBrush(lblFilename.ForeColor)
+            e.Graphics.DrawString(ExtractFilename(lblFilename.Text), lblFilename.Font, brush, New RectangleF(lblFilename.Left, lblFilename.Top, lblFilename.Width, lblFilename.Height), stringformat)
+        End Using
+        stringformat.Dispose()
 
 
     End Sub
@@ -165,10 +168,10 @@ Public Class FormProgress
         End If
     End Sub
 
-    Public Delegate Sub getlistfileTransferItemsDelegate()
+    Public Delegate Function getlistfileTransferItemsDelegate() As ListView.ListViewItemCollection
     Public Function getlistFileTransferItems() As ListView.ListViewItemCollection
         If listFileTransfer.InvokeRequired() Then
-            Dim d As New getlistfileTransferItemsDelegate(Sub() getlistFileTransferItems())
+            Dim d As New getlistfileTransferItemsDelegate(AddressOf getlistFileTransferItems)
             Return CType(listFileTransfer.Invoke(d), ListView.ListViewItemCollection)
         Else
             Return listFileTransfer.Items
@@ -282,6 +285,7 @@ Public Class FormProgress
         Else
             ' Find out the file type
             strTemp = CStr(ext.GetValue(Nothing))
+            ext.Close()
             If strTemp = Nothing Then
                 Return ResMan.GetString("UnknownExtension").Replace("ZZZ", UCase(Mid(strKey, 2)))
             End If
@@ -290,7 +294,9 @@ Public Class FormProgress
             If ext Is Nothing Then
                 Return Nothing
             End If
-            Return CStr(ext.GetValue(Nothing))
+            strTemp = CStr(ext.GetValue(Nothing))
+            ext.Close()
+            Return strTemp
         End If
     End Function
 

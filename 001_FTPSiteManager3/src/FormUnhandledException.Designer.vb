@@ -106,7 +106,7 @@ Partial Class FormUnhandledException
         Me.AcceptButton = Me.ButTerminate
         resources.ApplyResources(Me, "$this")
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
-        Me.CancelButton = Me.ButTerminate
+        Me.CancelButton = Me.ButIgnore
         Me.Controls.Add(Me.Panel3)
         Me.Controls.Add(Me.Panel1)
         Me.Name = "FormUnhandledException"

@@ -30,6 +30,7 @@ Public Class LMButtonXP
         End Get
         Set(ByVal value As Integer)
             m_ImageIndex = value
+            bmpdisable = Nothing
             Refresh()
         End Set
     End Property
@@ -40,6 +41,7 @@ Public Class LMButtonXP
         End Get
         Set(ByVal value As ImageList)
             m_ImageList = value
+            bmpdisable = Nothing
             Refresh()
         End Set
     End Property
@@ -48,7 +50,7 @@ Public Class LMButtonXP
     End Sub
 
     ''' <summary>
-    ''' Built on the first disabled paint and reused on later paints. Fully transparent pixels stay
+    ''' Built on the first disabled paint of each icon, then reused. Fully transparent pixels stay
     ''' as they are. Any other pixel becomes an opaque gray from 97 (black) to 226 (white:
     ''' 54+66+9+97).
     ''' </summary>
@@ -114,6 +116,7 @@ Public Class LMButtonXP
             Dim h As Integer = backgroundimage.Height
 
             e.Graphics.DrawImage(backgroundimage, New Rectangle(0, 0, w, h), 0, 0, w, h, GraphicsUnit.Pixel, ia)
+            ia.Dispose()
             e.Graphics.DrawImage(img, x, y)
         Else
             e.Graphics.DrawImage(img, x, y)

@@ -10,14 +10,17 @@ Public Class nListView : Inherits ListView
     Private Pbar As New Dictionary(Of PbarData, ProgressBar)
 
     Protected Overrides Sub OnColumnWidthChanged(e As ColumnWidthChangedEventArgs)
+        MyBase.OnColumnWidthChanged(e)
         PbarSize_changed()
     End Sub
 
     Protected Overrides Sub OnColumnWidthChanging(e As ColumnWidthChangingEventArgs)
+        MyBase.OnColumnWidthChanging(e)
         PbarSize_changed()
     End Sub
 
     Protected Overrides Sub OnColumnReordered(e As ColumnReorderedEventArgs)
+        MyBase.OnColumnReordered(e)
         PbarSize_changed()
     End Sub
 

@@ -186,6 +186,23 @@ Public Class FormMainJobsTests
         Assert.False(Connected())
     End Sub
 
+    ' A site chosen, then the local list clicked: the site list drops its selection, and Properties, still on, opens
+    ' nothing; with the site chosen again it opens the site.
+    <Fact>
+    Public Sub PropertiesOnceTheSiteIsNoLongerSelectedOpensNothing()
+        StartWithSite()
+        SelectItems(frm.listServer, siteName)
+        TestSupport.OnUi(frm, Sub() frm.listLocal.Focus())
+        Assert.True(TestSupport.OnUi(frm, Function() frm.boutonProperties.Enabled AndAlso frm.listServer.SelectedItems.Count = 0))
+        TestSupport.MouseClick(frm.boutonProperties)
+        Assert.False(TestSupport.WaitUntil(Function() TestSupport.FindForm(Of FormUnhandledException)() IsNot Nothing OrElse TestSupport.FindForm(Of FormConnection)() IsNot Nothing, 3000), State())
+        SelectItems(frm.listServer, siteName)
+        Press(frm.boutonProperties)
+        Dim dlg As FormConnection = TestSupport.WaitForForm(Of FormConnection)()
+        TestSupport.OnUi(dlg, Sub() dlg.ButQuit.PerformClick())
+        WaitModalEnd(dlg)
+    End Sub
+
     <Theory>
     <InlineData(False)>
     <InlineData(True)>
@@ -199,6 +216,9 @@ Public Class FormMainJobsTests
 
         SelectItems(frm.listLocal, "big.bin", "small.txt")
         Press(frm.contextualBoutonUploadLocal)
+        ' The dialog's rows, as a thread other than the window's reads them.
+        Dim progress As FormProgress = TestSupport.WaitForForm(Of FormProgress)()
+        Assert.Equal({"big.bin", "small.txt"}, progress.getlistFileTransferItems().Cast(Of ListViewItem)().Select(Function(i) i.Text).OrderBy(Function(n) n).ToArray())
         Dim labels As Dictionary(Of String, String) = FinishTransfer()
         WaitIdle()
         Assert.Equal(data, File.ReadAllBytes(Path.Combine(serverDir, "big.bin")))
@@ -507,6 +527,21 @@ Public Class FormMainJobsTests
         Assert.Equal({".."}, Items(frm.listLocal))
     End Sub
 
+    ' A folder that is gone is refused and the list stays where it was; Back then goes to the folder before.
+    <Fact>
+    Public Sub BackAfterARefusedFolderGoesToThePreviousFolder()
+        Directory.CreateDirectory(Path.Combine(localDir, "sub"))
+        frm = TestSupport.StartProgram()
+        Dim current = Function() TestSupport.OnUi(frm, Function() frm.LmSystemCombo1.CurrentDir.TrimEnd("/"c, "\"c))
+        TestSupport.OnUi(frm, Sub() frm.LmSystemCombo1.CurrentDir = localDir)
+        TestSupport.OnUi(frm, Sub() frm.LmSystemCombo1.CurrentDir = Path.Combine(localDir, "sub"))
+        TestSupport.Post(frm, Sub() frm.LmSystemCombo1.CurrentDir = Path.Combine(localDir, "gone"))
+        Assert.Equal(ResMan.GetString("ChrDirFailed"), TestSupport.AnswerMessageBox(DialogResult.OK))
+        Assert.Equal(Path.Combine(localDir, "sub"), current())
+        Press(frm.butUpDirXP1)
+        Assert.True(TestSupport.WaitUntil(Function() current() = localDir), current())
+    End Sub
+
     <Fact>
     Public Sub ServerRibbonButtonsRefreshCreateRenameOpenAndDelete()
         StartWithSite()
@@ -594,6 +629,29 @@ Public Class FormMainJobsTests
         Assert.True(TestSupport.WaitUntil(Function() cfg.IsDisposed))
     End Sub
 
+    ' OK with a size in letters is refused with a message and the dialog stays open; a firewall port emptied, then the
+    ' firewall turned off, does not stop OK.
+    <Fact>
+    Public Sub OptionsRefuseASizeInLettersAndLeaveAnUnusedFirewallPort()
+        frm = TestSupport.StartProgram()
+        Press(frm.butOptions)
+        Dim cfg As FormConfig = TestSupport.WaitForForm(Of FormConfig)()
+        Assert.True(TestSupport.WaitUntil(Function() TestSupport.OnUi(cfg, Function() cfg.txtMaxFileSize.Text) <> ""))
+        Dim size As String = TestSupport.OnUi(cfg, Function() cfg.txtMaxFileSize.Text)
+        TestSupport.OnUi(cfg, Sub() cfg.txtMaxFileSize.Text = "many")
+        TestSupport.Post(cfg, Sub() cfg.butOK.PerformClick())
+        TestSupport.AnswerMessageBox(DialogResult.OK)
+        Assert.True(TestSupport.OnUi(cfg, Function() cfg.Visible))
+        TestSupport.OnUi(cfg, Sub()
+                                  cfg.txtMaxFileSize.Text = size
+                                  cfg.chkUseProxy.Checked = True
+                                  cfg.txtFirewallPort.Text = ""
+                                  cfg.chkUseProxy.Checked = False
+                                  cfg.butOK.PerformClick()
+                              End Sub)
+        Assert.True(TestSupport.WaitUntil(Function() cfg.IsDisposed))
+    End Sub
+
     <Fact>
     Public Sub OptionsHelpOpensTheHelpFileAtItsTopic()
         Dim opened As String = TestSupport.Opener(Directory.CreateDirectory(Path.Combine(localDir, "bin")).FullName)
@@ -635,17 +693,18 @@ Public Class FormMainJobsTests
         WaitModalEnd(dlg)
     End Sub
 
+    ' The error comes from a handler the test adds to a check box of the Options dialog; Escape dismisses its report.
     <Fact>
     Public Sub AnUnexpectedErrorIsShownAndTheProgramGoesOn()
         frm = TestSupport.StartProgram()
         Press(frm.butOptions)
         Dim cfg As FormConfig = TestSupport.WaitForForm(Of FormConfig)()
         Assert.True(TestSupport.WaitUntil(Function() TestSupport.OnUi(cfg, Function() cfg.txtMaxFileSize.Text) <> ""))
-        TestSupport.OnUi(cfg, Sub() cfg.txtMaxFileSize.Text = "many")
-        TestSupport.MouseClick(cfg.butOK)
+        TestSupport.OnUi(cfg, Sub() AddHandler cfg.chkConfirmDisconnect.Click, Sub() Throw New InvalidOperationException("unexpected"))
+        TestSupport.MouseClick(cfg.chkConfirmDisconnect)
         Dim crash As FormUnhandledException = TestSupport.WaitForForm(Of FormUnhandledException)()
-        Assert.Contains("InvalidCastException", TestSupport.OnUi(crash, Function() crash.TextBoxStack.Text))
-        TestSupport.OnUi(crash, Sub() crash.ButIgnore.PerformClick())
+        Assert.Contains("InvalidOperationException", TestSupport.OnUi(crash, Function() crash.TextBoxStack.Text))
+        TestSupport.OnUi(crash, Sub() GetType(Form).GetMethod("ProcessDialogKey", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(crash, New Object() {Keys.Escape}))
         Assert.True(TestSupport.WaitUntil(Function() crash.IsDisposed OrElse Not TestSupport.OnUi(frm, Function() crash.Visible)))
         TestSupport.OnUi(cfg, Sub() cfg.butCancel.PerformClick())
         Assert.True(TestSupport.WaitUntil(Function() cfg.IsDisposed))

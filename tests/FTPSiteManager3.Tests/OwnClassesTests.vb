@@ -164,6 +164,8 @@ Public Class OwnClassesTests
             Assert.True(TestSupport.WaitUntil(Function() TestSupport.FindForm(Of FormConnection)() Is Nothing))
             ' Read on the program's thread, between its own steps.
             Assert.True(TestSupport.WaitUntil(Function() TestSupport.OnUi(frm, Function() LoadedSite(name).password = "changed")))
+            ' The site's own port, not the default of its security mode.
+            Assert.Equal(2121, TestSupport.OnUi(frm, Function() LoadedSite(name).port))
 
             ' Remove asks first; Yes removes the site from the list and from the saved sites.
             TestSupport.OnUi(frm, Sub() frm.listServer.Items.Cast(Of ListViewItem).First(Function(i) i.Text = name).Selected = True)
@@ -219,6 +221,28 @@ Public Class OwnClassesTests
     Private Shared Function PixelsOf(image As Bitmap) As String
         Return String.Join(",", From y In Enumerable.Range(0, image.Height) From x In Enumerable.Range(0, image.Width) Select image.GetPixel(x, y).ToArgb())
     End Function
+
+    ' Not connected, both transfer arrows are disabled and drawn grayed: the upload arrow given the download icon is
+    ' drawn as the download arrow is.
+    <Fact>
+    Public Sub DisabledArrowIsGrayedWithTheIconItIsGiven()
+        Dim frm As FormMain = TestSupport.StartProgram()
+        Try
+            Dim picture = Function(button As LMButtonXP) TestSupport.OnUi(frm, Function()
+                                                                                   Using image As New Bitmap(button.Width, button.Height)
+                                                                                       button.DrawToBitmap(image, New Rectangle(0, 0, button.Width, button.Height))
+                                                                                       Return PixelsOf(image)
+                                                                                   End Using
+                                                                               End Function)
+            Assert.False(TestSupport.OnUi(frm, Function() frm.butUploadXP.Enabled OrElse frm.butDownloadXP.Enabled))
+            Dim upload As String = picture(frm.butUploadXP)
+            TestSupport.OnUi(frm, Sub() frm.butUploadXP.ImageIndex = frm.butDownloadXP.ImageIndex)
+            Assert.NotEqual(upload, picture(frm.butUploadXP))
+            Assert.Equal(picture(frm.butDownloadXP), picture(frm.butUploadXP))
+        Finally
+            TestSupport.StopProgram(frm)
+        End Try
+    End Sub
 
     <Fact>
     Public Sub LocalFileOpensWithTheDesktopsOpener()

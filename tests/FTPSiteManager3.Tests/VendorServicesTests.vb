@@ -113,6 +113,9 @@ Public Class VendorServicesTests
         Using frm As New FormImportedConnections(lms.m_servers)
             frm.Show()
             Assert.Equal({"one.example", "two.example"}, frm.ListView1.Items.Cast(Of ListViewItem).Select(Function(i) i.Text))
+            ' OK before a row is chosen does not close the list.
+            frm.ButOK.PerformClick()
+            Assert.NotEqual(DialogResult.OK, frm.DialogResult)
             frm.ListView1.Items(1).Selected = True
             frm.ButOK.PerformClick()
             Assert.Equal(DialogResult.OK, frm.DialogResult)
