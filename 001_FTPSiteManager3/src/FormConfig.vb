@@ -52,9 +52,9 @@ Friend Class FormConfig
             End If
         End If
 
-        Dim maxFileSize As Long
-        If Not Long.TryParse(txtMaxFileSize.Text, maxFileSize) Then
-            'Blank or non-numeric maximum file size
+        Dim maxFileSize As Integer
+        If Not Integer.TryParse(txtMaxFileSize.Text, maxFileSize) Then
+            'Blank, non-numeric or too large maximum file size (the settings read it back as an Integer)
             MsgBox("Enter a number for the maximum file size.", MsgBoxStyle.Exclamation)
             Exit Sub
         End If
