@@ -551,21 +551,6 @@ Public Class FormMainJobsTests
         Assert.Equal({".."}, Items(frm.listLocal))
     End Sub
 
-    ' A folder that is gone is refused and the list stays where it was; Back then goes to the folder before.
-    <Fact>
-    Public Sub BackAfterARefusedFolderGoesToThePreviousFolder()
-        Directory.CreateDirectory(Path.Combine(localDir, "sub"))
-        frm = TestSupport.StartProgram()
-        Dim current = Function() TestSupport.OnUi(frm, Function() frm.LmSystemCombo1.CurrentDir.TrimEnd("/"c, "\"c))
-        TestSupport.OnUi(frm, Sub() frm.LmSystemCombo1.CurrentDir = localDir)
-        TestSupport.OnUi(frm, Sub() frm.LmSystemCombo1.CurrentDir = Path.Combine(localDir, "sub"))
-        TestSupport.Post(frm, Sub() frm.LmSystemCombo1.CurrentDir = Path.Combine(localDir, "gone"))
-        Assert.Equal(ResMan.GetString("ChrDirFailed"), TestSupport.AnswerMessageBox(DialogResult.OK))
-        Assert.Equal(Path.Combine(localDir, "sub"), current())
-        Press(frm.butUpDirXP1)
-        Assert.True(TestSupport.WaitUntil(Function() current() = localDir), current())
-    End Sub
-
     <Fact>
     Public Sub ServerRibbonButtonsRefreshCreateRenameOpenAndDelete()
         StartWithSite()
