@@ -81,6 +81,14 @@ Public Class FormMainJobsTests
         TestSupport.Click(button)
     End Sub
 
+    ''' <summary>Opens Options from the ribbon and waits for its boxes, which the dialog's Load fills after it shows.</summary>
+    Private Function OpenOptions() As FormConfig
+        Press(frm.butOptions)
+        Dim cfg As FormConfig = TestSupport.WaitForForm(Of FormConfig)()
+        Assert.True(TestSupport.WaitUntil(Function() TestSupport.OnUi(cfg, Function() cfg.txtMaxFileSize.Text) <> ""))
+        Return cfg
+    End Function
+
     Private Function State() As String
         Return "; open: " & TestSupport.OpenForms()
     End Function
@@ -621,10 +629,7 @@ Public Class FormMainJobsTests
     Public Sub OptionsAreSavedAndReadBack()
         frm = TestSupport.StartProgram()
         Dim size As String = CStr(New Random().Next(100000, 999999))
-        Press(frm.butOptions)
-        Dim cfg As FormConfig = TestSupport.WaitForForm(Of FormConfig)()
-        ' The boxes are filled by the dialog's Load, which may end after the dialog shows.
-        Assert.True(TestSupport.WaitUntil(Function() TestSupport.OnUi(cfg, Function() cfg.txtMaxFileSize.Text) <> ""))
+        Dim cfg As FormConfig = OpenOptions()
         Dim previous As String = TestSupport.OnUi(cfg, Function() cfg.txtMaxFileSize.Text)
         TestSupport.OnUi(cfg, Sub()
                                   cfg.txtMaxFileSize.Text = size
@@ -635,9 +640,7 @@ Public Class FormMainJobsTests
         Assert.True(TestSupport.WaitUntil(Function() cfg.IsDisposed))
         TestSupport.StopProgram(frm)
         frm = TestSupport.StartProgram()
-        Press(frm.butOptions)
-        cfg = TestSupport.WaitForForm(Of FormConfig)()
-        Assert.True(TestSupport.WaitUntil(Function() TestSupport.OnUi(cfg, Function() cfg.txtMaxFileSize.Text) <> ""))
+        cfg = OpenOptions()
         Assert.Equal(size, TestSupport.OnUi(cfg, Function() cfg.txtMaxFileSize.Text))
         Assert.True(TestSupport.OnUi(cfg, Function() cfg.radOpenExecute.Checked))
         TestSupport.OnUi(cfg, Sub()
@@ -653,9 +656,7 @@ Public Class FormMainJobsTests
     <Fact>
     Public Sub OptionsRefuseASizeInLettersAndLeaveAnUnusedFirewallPort()
         frm = TestSupport.StartProgram()
-        Press(frm.butOptions)
-        Dim cfg As FormConfig = TestSupport.WaitForForm(Of FormConfig)()
-        Assert.True(TestSupport.WaitUntil(Function() TestSupport.OnUi(cfg, Function() cfg.txtMaxFileSize.Text) <> ""))
+        Dim cfg As FormConfig = OpenOptions()
         Dim size As String = TestSupport.OnUi(cfg, Function() cfg.txtMaxFileSize.Text)
         TestSupport.OnUi(cfg, Sub() cfg.txtMaxFileSize.Text = "many")
         TestSupport.Post(cfg, Sub() cfg.butOK.PerformClick())
@@ -716,9 +717,7 @@ Public Class FormMainJobsTests
     <Fact>
     Public Sub AnUnexpectedErrorIsShownAndTheProgramGoesOn()
         frm = TestSupport.StartProgram()
-        Press(frm.butOptions)
-        Dim cfg As FormConfig = TestSupport.WaitForForm(Of FormConfig)()
-        Assert.True(TestSupport.WaitUntil(Function() TestSupport.OnUi(cfg, Function() cfg.txtMaxFileSize.Text) <> ""))
+        Dim cfg As FormConfig = OpenOptions()
         TestSupport.OnUi(cfg, Sub() AddHandler cfg.chkConfirmDisconnect.Click, Sub() Throw New InvalidOperationException("unexpected"))
         TestSupport.MouseClick(cfg.chkConfirmDisconnect)
         Dim crash As FormUnhandledException = TestSupport.WaitForForm(Of FormUnhandledException)()
