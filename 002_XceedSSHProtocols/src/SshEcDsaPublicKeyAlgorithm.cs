@@ -148,7 +148,7 @@ namespace Xceed.SSH.Protocols
       {
         if( this.RandomInternal != null )
         {
-          ( ( IDisposable )this.RandomInternal ).Dispose();
+          this.RandomInternal.Dispose();
           this.RandomInternal = null;
         }
 
@@ -244,7 +244,7 @@ namespace Xceed.SSH.Protocols
             do
             {
               k.genRandomBits( bitCountOfK, this.RandomInternal );
-            } while( k <= ( Xceed.Utils.Numerics.BigInteger )0 || k >= n );
+            } while( k <= 0 || k >= n );
           }
           else
           {
@@ -264,11 +264,11 @@ namespace Xceed.SSH.Protocols
           // If r == 0, repeat.
           // ---------------------------------------------------------------------------
 
-          if( sR == ( Xceed.Utils.Numerics.BigInteger )0 )
+          if( sR == 0 )
           {
             // Sets s to zero so the outer loop condition repeats with a new k. With a fixed m_K,
             // the same r comes back every time.
-            sS = ( Xceed.Utils.Numerics.BigInteger )0;
+            sS = 0;
             continue;
           }
 
@@ -286,7 +286,7 @@ namespace Xceed.SSH.Protocols
           // ---------------------------------------------------------------------------
           // If s == 0, repeat.
           // ---------------------------------------------------------------------------
-        } while( sS == ( Xceed.Utils.Numerics.BigInteger )0 );
+        } while( sS == 0 );
 
         // The true argument is passed to getBytes; each value is then written as an SSH mpint.
         bytesR = sR.getBytes( true );
