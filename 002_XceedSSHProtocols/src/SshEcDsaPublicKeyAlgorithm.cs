@@ -253,7 +253,7 @@ namespace Xceed.SSH.Protocols
 
 
           // -----------------------------------------------------------------------------
-          // Let (x1,y1) = k * G.  Let r = x1 mod n.+
+          // Let (x1,y1) = k * G.  Let r = x1 mod n.
           // -----------------------------------------------------------------------------
 
           sR = EllipticCurvePoint.ScalarMultiplication( m_curve.BasePointGX, m_curve.BasePointGY,
@@ -350,19 +350,19 @@ namespace Xceed.SSH.Protocols
 
         // u1 = e·s⁻¹ mod n and u2 = r·s⁻¹ mod n; the point u1·G + u2·Q must then have x ≡ r (mod
         // n).
-        Xceed.Utils.Numerics.BigInteger n1 = messageHash.modMul( sWInv, n );
-        Xceed.Utils.Numerics.BigInteger n2 = sR.modMul( sWInv, n );
+        Xceed.Utils.Numerics.BigInteger u1 = messageHash.modMul( sWInv, n );
+        Xceed.Utils.Numerics.BigInteger u2 = sR.modMul( sWInv, n );
 
         var basePointGX = new Xceed.Utils.Numerics.BigInteger( curve.BasePointGX );
         var basePointGY = new Xceed.Utils.Numerics.BigInteger( curve.BasePointGY );
 
         EllipticCurvePoint p1 = EllipticCurvePoint.ScalarMultiplicationRaw( basePointGX, basePointGY,
-                                                                            n1,
+                                                                            u1,
                                                                             prime, coefficientA,
                                                                             unit, eight, aMinus3 );
 
         EllipticCurvePoint p2 = EllipticCurvePoint.ScalarMultiplicationRaw( m_Q.X, m_Q.Y,
-                                                                            n2,
+                                                                            u2,
                                                                             prime, coefficientA,
                                                                             unit, eight, aMinus3 );
 
