@@ -40,7 +40,7 @@ namespace Xceed.SSH.Protocols
     {
       return "rsa-sha2-512";
     }
-  }
 
-  #endregion
+    #endregion
+  }
 }
