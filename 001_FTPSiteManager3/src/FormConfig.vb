@@ -221,7 +221,7 @@ Friend Class FormConfig
         HelpDlg()
     End Sub
 
-    Private Sub FormRegister_HelpRequested(ByVal sender As Object, ByVal hlpevent As System.Windows.Forms.HelpEventArgs) Handles MyBase.HelpRequested
+    Private Sub FormConfig_HelpRequested(ByVal sender As Object, ByVal hlpevent As System.Windows.Forms.HelpEventArgs) Handles MyBase.HelpRequested
         HelpDlg()
     End Sub
 
@@ -249,7 +249,7 @@ Friend Class FormConfig
     ''' Only backspace (8) and the digits 0 to 9 (codes 48 to 57) get through; any other typed
     ''' character is marked handled and dropped.
     ''' </summary>
-    Private Sub TextBox1_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtMaxTransfer.KeyPress
+    Private Sub txtMaxTransfer_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtMaxTransfer.KeyPress
 
         If Asc(e.KeyChar) <> 8 Then
 
@@ -268,7 +268,7 @@ Friend Class FormConfig
     ''' be cleared and retyped. For example, typing "12" gives 12, which is above 10, so the box is
     ''' reset to "1".
     ''' </summary>
-    Private Sub TextBox1_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles txtMaxTransfer.KeyUp
+    Private Sub txtMaxTransfer_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles txtMaxTransfer.KeyUp
 
         If e.KeyCode <> Keys.Delete Then
 

@@ -349,7 +349,7 @@ Public Class FormConnection
         End If
     End Sub
 
-    Private Sub Button2_Click(ByVal sender As Object, ByVal e As EventArgs) Handles butBuyNow.Click
+    Private Sub butBuyNow_Click(ByVal sender As Object, ByVal e As EventArgs) Handles butBuyNow.Click
         CLMSystem.OpenURL(ResMan.GetString("WEBSOLUTIONURL"))
     End Sub
 
@@ -377,7 +377,7 @@ Public Class FormConnection
         End If
     End Sub
 
-    Private Sub butBuyWebSol_Click(sender As Object, e As EventArgs) Handles butRequestCode.Click
+    Private Sub butRequestCode_Click(sender As Object, e As EventArgs) Handles butRequestCode.Click
         Dim frm As FormSubDomain = New FormSubDomain()
         If (frm.ShowDialog() = Windows.Forms.DialogResult.OK) Then
             Me.m_server.DeepCopy(frm.m_server)

@@ -303,7 +303,7 @@ Partial Public Class FormMain
 
     Private Sub listServer_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles listServer.MouseUp
         If (e.Button = MouseButtons.Right) Then
-            ContextHandler2(listServer, e)
+            ContextHandlerServer(listServer, e)
             mnuServerFiles.Show(listServer, New System.Drawing.Point(e.X, e.Y))
             CheckControlContext()
         Else
@@ -315,7 +315,7 @@ Partial Public Class FormMain
     ''' While connected, this menu offers file actions. When not connected, it offers connection
     ''' actions instead.
     ''' </summary>
-    Protected Sub ContextHandler2(ByVal sender As System.Object, ByVal e As EventArgs)
+    Protected Sub ContextHandlerServer(ByVal sender As System.Object, ByVal e As EventArgs)
         mnuServerFiles.Items.Clear()
         Dim newFolderS As New ToolStripMenuItem(ResMan.GetString("NewFolder"), register.serverfolder_16x16, AddressOf newFolderServer_click)
         Dim open As New ToolStripMenuItem(ResMan.GetString("OpenFile"), register.serverexecute_16x16, AddressOf openServer_click)

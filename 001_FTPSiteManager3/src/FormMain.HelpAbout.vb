@@ -35,10 +35,7 @@ Partial Public Class FormMain
         LMFTPUtilWRP.CLMSystem.OpenURL(ResMan.GetString("HelpLink"))
     End Sub
 
-    ''' <summary>
-    ''' Despite its name, this handler is bound to butAbout.
-    ''' </summary>
-    Private Sub BackstageViewButton2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles butAbout.Click
+    Private Sub butAbout_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles butAbout.Click
         Dim formAbout As FormAbout = New FormAbout
         ' ProductVersion comes from the running assembly's version attributes, so the dialog shows
         ' what was built.

@@ -453,7 +453,7 @@ Partial Public Class FormMain
     End Sub
 
     'Ouvre le formulaire Options
-    Private Sub fileOptions_Click(sender As Object, e As EventArgs) Handles butOptions.Click
+    Private Sub butOptions_Click(sender As Object, e As EventArgs) Handles butOptions.Click
         Options()
     End Sub
 

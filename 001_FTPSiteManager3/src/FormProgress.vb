@@ -212,11 +212,11 @@ Public Class FormProgress
     End Sub
 
     ''' <summary>
-    ''' Despite its name, this handles VisibleChanged, so it runs on every Hide as well. It rebuilds
+    ''' It runs on every Hide as well. It rebuilds
     ''' only when the form becomes visible. RefreshList clears rows and bars first, then one bar is
     ''' added per row, then col2 is filled in the same order.
     ''' </summary>
-    Private Sub Form1_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.VisibleChanged
+    Private Sub FormProgress_VisibleChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.VisibleChanged
         If Me.Visible = True Then
             Dim i, m As Integer
             RefreshList()

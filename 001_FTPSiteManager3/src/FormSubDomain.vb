@@ -6,7 +6,7 @@ Imports System.Text.RegularExpressions
 
 Public Class FormSubDomain
 
-    Private Sub LinkLabel1_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles linklabelMoreInfo.LinkClicked
+    Private Sub linklabelMoreInfo_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles linklabelMoreInfo.LinkClicked
         Dim language As String = "en"
         Select Case System.Threading.Thread.CurrentThread.CurrentUICulture.TwoLetterISOLanguageName
             Case "fr"

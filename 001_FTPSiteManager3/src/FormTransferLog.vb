@@ -119,11 +119,11 @@ Public Class FormTransferLog
                               Handles ButHelp.Click
         HelpDlg()
     End Sub '*******************************************************************************
-    'NAME:          FormTransfertLog_HelpRequested
+    'NAME:          FormTransferLog_HelpRequested
     'DESCRIPTION:   Event handler for the help events for this form
     'PARAMETERS:    Standard win event handler parameters
     'RETURNS:       void
-    Private Sub FormTransfertLog_HelpRequested(ByVal sender As System.Object, _
+    Private Sub FormTransferLog_HelpRequested(ByVal sender As System.Object, _
                                                ByVal hlpevent As System.Windows.Forms.HelpEventArgs) _
                                                Handles MyBase.HelpRequested
         HelpDlg()

@@ -113,7 +113,7 @@ Public Class FormUploadSite
     ''' <summary>
     ''' F1 opens the same help topic as the Help button.
     ''' </summary>
-    Private Sub FormRegister_HelpRequested(ByVal sender As Object, ByVal hlpevent As System.Windows.Forms.HelpEventArgs) Handles Me.HelpRequested
+    Private Sub FormUploadSite_HelpRequested(ByVal sender As Object, ByVal hlpevent As System.Windows.Forms.HelpEventArgs) Handles Me.HelpRequested
         HelpDlg()
     End Sub
 
