@@ -22,7 +22,7 @@ Partial Public Class FormMain
         End If
 
         ' The download runs on a thread-pool thread so the UI thread keeps pumping messages.
-        Await Task.Factory.StartNew(Sub() do_dwni(totalBytes, localDir), CancellationToken.None, TaskCreationOptions.None, TaskScheduler.Default)
+        Await Task.Factory.StartNew(Sub() TransferDownload(totalBytes, localDir), CancellationToken.None, TaskCreationOptions.None, TaskScheduler.Default)
 
         ' After the Await, execution is back on the WinForms context, so the transfer flags can be
         ' reset and the local list refreshed from here.
@@ -41,7 +41,7 @@ Partial Public Class FormMain
     ''' Runs on the task StartDownload starts; as in TransferUpload, the transfers DownloadFiles
     ''' starts are attached children of that task. localDir ends with a path separator.
     ''' </summary>
-    Private Sub do_dwni(ByRef totalBytes As Long, ByVal localDir As String)
+    Private Sub TransferDownload(ByRef totalBytes As Long, ByVal localDir As String)
         Thread.CurrentThread.CurrentCulture = m_cultureInfo
         Thread.CurrentThread.CurrentUICulture = m_cultureInfo
         multiXceed.DownloadFiles(colFilestoTransfer, renames, localDir)

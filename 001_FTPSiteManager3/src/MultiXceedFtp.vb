@@ -366,14 +366,14 @@ Public Class MultiXceedFtp
 	End Sub
 
 	Private Sub CheckConnection()
-		Dim noCon As Boolean = False
+		Dim live As Boolean = False
 		For i As Integer = 0 To 9
 			If connected(i) Then
-				noCon = True
+				live = True
 				Exit For
 			End If
 		Next
-		If noCon Then
+		If live Then
 			If Not _frmMain.TransferInProgress Then
 				Dropped()
 			End If
@@ -487,9 +487,9 @@ Public Class MultiXceedFtp
 
 	Private Function GetAvailableXceed() As Integer
 		While _connected
-			Dim xFoo As Integer = WaitHandle.WaitAny(semaphores, 5000)
-			If xFoo <> WaitHandle.WaitTimeout Then
-				Return xFoo
+			Dim key As Integer = WaitHandle.WaitAny(semaphores, 5000)
+			If key <> WaitHandle.WaitTimeout Then
+				Return key
 			End If
 		End While
 		Return 0

@@ -572,18 +572,18 @@ Public Class MultiXceedSFtp
             If _abort Then
                 Exit For
             End If
-            Dim list As DirEntry = CType(col.Item(i).Tag, DirEntry)
-            If (list.dType = DirEntryType.DET_FILE) Then
+            Dim entry As DirEntry = CType(col.Item(i).Tag, DirEntry)
+            If (entry.dType = DirEntryType.DET_FILE) Then
                 ' olderThan is compared as a string, so it filters by age only when sDate sorts in
                 ' date order. Nothing deletes every file.
-                If (olderThan = Nothing Or list.sDate < olderThan) Then
-                    Delete(list.filename, False)
+                If (olderThan = Nothing Or entry.sDate < olderThan) Then
+                    Delete(entry.filename, False)
                 End If
-            ElseIf (list.dType = DirEntryType.DET_DIRECTORY) Then
+            ElseIf (entry.dType = DirEntryType.DET_DIRECTORY) Then
                 _frmMain.SetLabelText(_frmMain.m_frmDeleteProgress.lblFile, ResMan.GetString("FtpRemoteListing"))
                 Dim remoteFiles As Microsoft.VisualBasic.Collection
                 Try
-                    Dim remotePath As String = _currentFolder & "/" & list.filename
+                    Dim remotePath As String = _currentFolder & "/" & entry.filename
                     remoteFiles = _frmMain.GetRemoteBranch(remotePath)
                 Catch ex As Exception
                     ' A branch that cannot be listed ends the whole batch, not just this folder.
@@ -599,19 +599,19 @@ Public Class MultiXceedSFtp
                     Dim subItem As DirEntry = CType(remoteFiles.Item(j), DirEntry)
                     If (subItem.dType = DirEntryType.DET_FILE) Then
                         If (olderThan = Nothing Or subItem.sDate < olderThan) Then
-                            Delete(list.filename & "/" & subItem.filename, False)
+                            Delete(entry.filename & "/" & subItem.filename, False)
                         End If
                     ElseIf (subItem.dType = DirEntryType.DET_DIRECTORY) Then
                         ' Folders are removed only without a date filter, since a filter can leave
                         ' files inside them.
                         If (olderThan = Nothing) Then
-                            Delete(list.filename & "/" & subItem.filename, True)
+                            Delete(entry.filename & "/" & subItem.filename, True)
                         End If
                     End If
                 Next
 
                 If (olderThan = Nothing) Then
-                    Delete(list.filename, True)
+                    Delete(entry.filename, True)
                 End If
             End If
         Next
@@ -802,15 +802,15 @@ Public Class MultiXceedSFtp
         If Not _connected Then
             Return False
         End If
-        Dim success As Integer = 1
+        Dim reconnect As Integer = 1
         ' Up to MAX_RECONNECTS attempts, RECONNECT_DELAY ms apart: three failed tries wait 2 ×
         ' 1500 = 3000 ms in total.
-        While success <= MAX_RECONNECTS
+        While reconnect <= MAX_RECONNECTS
             Try
                 NewSession(key)
                 Exit While
             Catch ex As Exception
-                If success = MAX_RECONNECTS Then
+                If reconnect = MAX_RECONNECTS Then
                     ' After the last failure, the whole connection is dropped if no session is
                     ' live or no transfer is running.
                     CheckConnection()
@@ -818,7 +818,7 @@ Public Class MultiXceedSFtp
                 End If
             End Try
             Await Task.Delay(RECONNECT_DELAY)
-            success += 1
+            reconnect += 1
         End While
 
         ' Same order as in Connect: the slot is marked connected first so Release actually signals

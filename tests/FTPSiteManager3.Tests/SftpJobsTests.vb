@@ -98,7 +98,7 @@ Public Class SftpJobsTests
         TestSupport.OnUi(frm, Sub() Invoke(frm, "listServer_ItemActivate", frm.listServer, EventArgs.Empty))
     End Sub
 
-    ''' <summary>Runs a batch as TransferUpload/do_dwni do: the transfers are attached children of one task.</summary>
+    ''' <summary>Runs a batch as TransferUpload/TransferDownload do: the transfers are attached children of one task.</summary>
     Private Shared Sub Batch(work As Action)
         Assert.True(Task.Factory.StartNew(work, CancellationToken.None, TaskCreationOptions.None, TaskScheduler.Default).Wait(TimeSpan.FromMinutes(3)))
     End Sub
