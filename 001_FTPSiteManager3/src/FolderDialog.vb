@@ -11,7 +11,7 @@ Public Class FolderDialog
     ''' <summary>
     ''' Shows the picker with a fixed description.
     ''' </summary>
-    Public Function bw() As DialogResult
+    Public Function Browse() As DialogResult
         Return DisplayDialog("select the dir")
     End Function
 

@@ -662,9 +662,9 @@ Partial Public Class FormMain
                                     ' source extension is added back. For example, "report.pdf"
                                     ' renamed to "report2" is stored as renames("report.pdf") =
                                     ' "report2.pdf".
-                                    Dim extention As String
-                                    extention = IO.Path.GetExtension(de_source.filename)
-                                    renames(de_source.filename) = m_frmTextPopup.getnameText() & extention
+                                    Dim extension As String
+                                    extension = IO.Path.GetExtension(de_source.filename)
+                                    renames(de_source.filename) = m_frmTextPopup.getnameText() & extension
                                     fileExists = True
                                 End If
                             ElseIf m_frmFileAlreadyExists.skip Then

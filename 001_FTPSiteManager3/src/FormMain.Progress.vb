@@ -9,7 +9,7 @@ Partial Public Class FormMain
     Private Enum EXISTING_FILE_ACTIONS As Integer
         ASK = 0
         REPLACE_ALL = 1
-        SKIL_ALL = 2
+        SKIP_ALL = 2
     End Enum
 
     Private Enum IMAGE_INDEXES As Integer
@@ -161,10 +161,10 @@ Partial Public Class FormMain
             Exit Sub
         End If
 
-        Dim objDir2 As Globals.DirEntry
-        objDir2 = listLocal.FocusedItem.Tag
+        Dim de As Globals.DirEntry
+        de = listLocal.FocusedItem.Tag
 
-        If objDir2.dType = DirEntryType.DET_FILE Then
+        If de.dType = DirEntryType.DET_FILE Then
             ' A setting of 0 makes activating a local file upload it; any other value opens it
             ' locally instead.
             If g_ftpConfig.openOnLocalDblClick = 0 Then
@@ -172,11 +172,11 @@ Partial Public Class FormMain
             Else
                 ExecuteLocal()
             End If
-        ElseIf objDir2.dType = DirEntryType.DET_MY_COMPUTER Then
+        ElseIf de.dType = DirEntryType.DET_MY_COMPUTER Then
             LmSystemCombo1.CurrentDir = "<MY.COMPUTER>"
         Else
-            LmSystemCombo1.CurrentDir = objDir2.fullpath
-            If objDir2.dType = DirEntryType.DET_DIRECTORY AndAlso butToggleSynchBrowsing.Pressed Then AttemptRemoteDirChange(objDir2.filename)
+            LmSystemCombo1.CurrentDir = de.fullpath
+            If de.dType = DirEntryType.DET_DIRECTORY AndAlso butToggleSynchBrowsing.Pressed Then AttemptRemoteDirChange(de.filename)
         End If
     End Sub
 

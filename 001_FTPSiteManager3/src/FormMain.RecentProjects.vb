@@ -178,13 +178,13 @@ Partial Public Class FormMain
 
         Dim pageInfo As New System.IO.FileInfo(startPage)
         Dim pureName As String = Mid(pageInfo.Name, 1, Len(pageInfo.Name) - Len(pageInfo.Extension))
-        Dim thumbnailLogoBmp As String = IO.Path.Combine(pageInfo.DirectoryName, "~tn_" & pureName & ".png")
-        If System.IO.File.Exists(thumbnailLogoBmp) Then
-            Return thumbnailLogoBmp
+        Dim thumbnailPath As String = IO.Path.Combine(pageInfo.DirectoryName, "~tn_" & pureName & ".png")
+        If System.IO.File.Exists(thumbnailPath) Then
+            Return thumbnailPath
         End If
-        thumbnailLogoBmp = IO.Path.Combine(pageInfo.DirectoryName, "~tn_" & pureName & ".gif")
-        If System.IO.File.Exists(thumbnailLogoBmp) Then
-            Return thumbnailLogoBmp
+        thumbnailPath = IO.Path.Combine(pageInfo.DirectoryName, "~tn_" & pureName & ".gif")
+        If System.IO.File.Exists(thumbnailPath) Then
+            Return thumbnailPath
         End If
         Return ""
     End Function

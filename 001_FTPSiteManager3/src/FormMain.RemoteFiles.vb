@@ -134,11 +134,11 @@ Partial Public Class FormMain
             Try
                 ' This keeps the history file's folder, including its trailing backslash, and
                 ' reads lmftp.ini beside it. For example, "C:\a\b.x" becomes "C:\a\lmftp.ini".
-                Dim iniFolderPath As String = recentWCProjects.GetHistoryFile(i).Remove(recentWCProjects.GetHistoryFile(i).LastIndexOfAny("\/".ToCharArray()) + 1) + "lmftp.ini"
+                Dim iniFilePath As String = recentWCProjects.GetHistoryFile(i).Remove(recentWCProjects.GetHistoryFile(i).LastIndexOfAny("\/".ToCharArray()) + 1) + "lmftp.ini"
                 Dim strBuffer As String = Space(250)
                 Dim name As String = "Connection"
                 Dim key As String = "DisplayName"
-                GetPrivateProfileString(name, key, "", strBuffer, 250, iniFolderPath)
+                GetPrivateProfileString(name, key, "", strBuffer, 250, iniFilePath)
                 ' GetPrivateProfileString writes a null-terminated value into the 250-character
                 ' buffer. If no null is found, Remove throws, and the catch skips that history
                 ' entry.
@@ -154,11 +154,11 @@ Partial Public Class FormMain
         Dim nbHistoriesMC As Integer = recentWCProjects.GetNbHistoryFilesMC()
         For i = 0 To nbHistoriesMC
             Try
-                Dim iniFolderPath As String = recentWCProjects.GetHistoryFileMC(i).Remove(recentWCProjects.GetHistoryFileMC(i).LastIndexOfAny("\/".ToCharArray()) + 1) + "lmftp.ini"
+                Dim iniFilePath As String = recentWCProjects.GetHistoryFileMC(i).Remove(recentWCProjects.GetHistoryFileMC(i).LastIndexOfAny("\/".ToCharArray()) + 1) + "lmftp.ini"
                 Dim strBuffer As String = Space(250)
                 Dim name As String = "Connection"
                 Dim key As String = "DisplayName"
-                GetPrivateProfileString(name, key, "", strBuffer, 250, iniFolderPath)
+                GetPrivateProfileString(name, key, "", strBuffer, 250, iniFilePath)
                 Dim displayNameFromHistory As String = strBuffer.Remove(strBuffer.IndexOf(vbNullChar, StringComparison.Ordinal))
                 If (displayNameFromHistory = displayName) Then
                     Return True
@@ -602,7 +602,7 @@ Partial Public Class FormMain
     Private Sub listLocal_AfterLabelEdit(sender As Object, e As LabelEditEventArgs) Handles listLocal.AfterLabelEdit
         Dim newFilePath As String
         Dim currentFile, newFile As IO.FileInfo
-        Dim strFileTypeChanged As Boolean
+        Dim fileTypeChanged As Boolean
         Dim entry As DirEntry
         Dim lvi As ListViewItem
 
@@ -652,7 +652,7 @@ Partial Public Class FormMain
 
             currentFile = Nothing
             newFile = Nothing
-            strFileTypeChanged = False
+            fileTypeChanged = False
             Try
                 ' This drops the name and one separator from fullpath. For example, "C:\a\b.txt"
                 ' with name "b.txt" keeps 10-5-1 = 4 characters, "C:\a". A folder "C:\a\d\" with
@@ -670,7 +670,7 @@ Partial Public Class FormMain
                 ' A name containing a slash or backslash moves the item elsewhere, so the list is
                 ' reloaded.
                 If Not InStr(e.Label, "\") = 0 Or Not InStr(e.Label, "/") = 0 Then
-                    strFileTypeChanged = True
+                    fileTypeChanged = True
                 End If
                 Rename(entry.fullpath, newFilePath)
                 entry.filename = e.Label
@@ -691,10 +691,10 @@ Partial Public Class FormMain
 
             ' if the type file of the file is changed by the rename, reload the local file list to update the icons
             If Not currentFile Is Nothing AndAlso Not newFile Is Nothing AndAlso Not currentFile.Extension = newFile.Extension Then
-                strFileTypeChanged = True
+                fileTypeChanged = True
             End If
 
-            If strFileTypeChanged Then
+            If fileTypeChanged Then
                 RefreshLocalFiles()
             End If
         End If

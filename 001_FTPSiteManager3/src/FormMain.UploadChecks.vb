@@ -194,20 +194,20 @@ Partial Public Class FormMain
     Private Sub ResolveDe(ByRef de As DirEntry)
 
         If de.fullpath <> "" Then
-            ' When the shortcut cannot be resolved, actualDe stays empty and de is left as it was.
+            ' When the shortcut cannot be resolved, targetPath stays empty and de is left as it was.
             If New IO.FileInfo(de.fullpath).Extension = ".lnk" Then
-                Dim actualDe As String = ""
+                Dim targetPath As String = ""
 
-                m_util.LnkResolve(Me.Handle, de.fullpath, actualDe)
+                m_util.LnkResolve(Me.Handle, de.fullpath, targetPath)
 
                 'Si la destination existe, ajoute au tableau des descripteurs
                 'd'éléments du répertoire courant
-                If actualDe <> "" Then
+                If targetPath <> "" Then
                     de = New DirEntry
-                    de.filename = System.IO.Path.GetFileName(actualDe)
-                    de.fullpath = actualDe
-                    If New IO.DirectoryInfo(actualDe).Exists Then
-                        Dim dirInfo As New IO.DirectoryInfo(actualDe)
+                    de.filename = System.IO.Path.GetFileName(targetPath)
+                    de.fullpath = targetPath
+                    If New IO.DirectoryInfo(targetPath).Exists Then
+                        Dim dirInfo As New IO.DirectoryInfo(targetPath)
                         de.dType = DirEntryType.DET_DIRECTORY
                         de.lSize = 0
                         ' Dates use the sortable "yyyy-MM-dd HH:mm:ss" form, which CheckOverwrites
@@ -219,8 +219,8 @@ Partial Public Class FormMain
                         de.fullpath &= "\"
                     Else
                         de.dType = DirEntryType.DET_FILE
-                        de.lSize = FileLen(actualDe)
-                        de.sDate = Format(FileDateTime(actualDe), "yyyy-MM-dd HH:mm:ss")
+                        de.lSize = FileLen(targetPath)
+                        de.sDate = Format(FileDateTime(targetPath), "yyyy-MM-dd HH:mm:ss")
                     End If
                 End If
             End If

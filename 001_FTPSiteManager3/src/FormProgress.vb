@@ -179,31 +179,31 @@ Public Class FormProgress
     End Function
 
     ''' <summary>
-    ''' Holds the DirEntry of each list row in row order, so col2(k - 1) belongs to the bar named
-    ''' "Progressbar" &amp; k. ReDim col2(n) gives n + 1 slots, and the last one stays empty.
+    ''' Holds the DirEntry of each list row in row order, so rowEntries(k - 1) belongs to the bar named
+    ''' "Progressbar" &amp; k. ReDim rowEntries(n) gives n + 1 slots, and the last one stays empty.
     ''' </summary>
-    Private col2() As DirEntry
+    Private rowEntries() As DirEntry
     Private relativeLocalPath As String
     Private pathProject As String = ""
 
-    Public Sub updateProgressBar(ByVal i As Short, ByVal filename As String)
+    Public Sub updateProgressBar(ByVal percent As Short, ByVal filename As String)
         Dim n2 As Integer
-        ' col2.Count - 1 equals the row count. For 3 rows, col2 has 4 slots and n2 runs 1 to 3,
+        ' rowEntries.Count - 1 equals the row count. For 3 rows, rowEntries has 4 slots and n2 runs 1 to 3,
         ' reading indices 0 to 2. Every row with a matching name is updated, so duplicate names
         ' all move together.
-        For n2 = 1 To col2.Count - 1
-            If col2(n2 - 1).filename = filename Then
-                listFileTransfer.UpdateProgressBar("Progressbar" & n2, i)
+        For n2 = 1 To rowEntries.Count - 1
+            If rowEntries(n2 - 1).filename = filename Then
+                listFileTransfer.UpdateProgressBar("Progressbar" & n2, percent)
             End If
         Next
     End Sub
 
-    Public Sub resetProgressBar(ByVal i As Integer)
+    Public Sub resetProgressBar(ByVal percent As Integer)
         Dim n2 As Integer
-        For n2 = 1 To col2.Count - 1
-            Select Case col2(n2 - 1).dType
+        For n2 = 1 To rowEntries.Count - 1
+            Select Case rowEntries(n2 - 1).dType
                 Case Else
-                    listFileTransfer.UpdateProgressBar("Progressbar" & n2, i)
+                    listFileTransfer.UpdateProgressBar("Progressbar" & n2, percent)
                     ' Goes through RefreshProgressBarValue so the repaint runs on the bar's own
                     ' thread.
                     RefreshProgressBarValue(listFileTransfer.getPB("Progressbar" & n2))
@@ -214,7 +214,7 @@ Public Class FormProgress
     ''' <summary>
     ''' It runs on every Hide as well. It rebuilds
     ''' only when the form becomes visible. RefreshList clears rows and bars first, then one bar is
-    ''' added per row, then col2 is filled in the same order.
+    ''' added per row, then rowEntries is filled in the same order.
     ''' </summary>
     Private Sub FormProgress_VisibleChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.VisibleChanged
         If Me.Visible = True Then
@@ -227,10 +227,10 @@ Public Class FormProgress
                 listFileTransfer.AddProgressBar("Progressbar" & m, m - 1, 4)
             Next
             n = listFileTransfer.Items.Count
-            ReDim col2(n)
+            ReDim rowEntries(n)
             i = 0
             For Each item As System.Windows.Forms.ListViewItem In listFileTransfer.Items
-                col2(i) = CType(item.Tag, DirEntry)
+                rowEntries(i) = CType(item.Tag, DirEntry)
                 i += 1
             Next
         End If
@@ -354,19 +354,19 @@ Public Class FormProgress
             ext = strName
         End If
 
-        Dim col As Integer
-        col = -1
-        ' Collection.Item throws on a missing key; col then stays -1, meaning not cached.
+        Dim index As Integer
+        index = -1
+        ' Collection.Item throws on a missing key; index then stays -1, meaning not cached.
         Try
-            col = CInt(colExtensions.Item(ext))
+            index = CInt(colExtensions.Item(ext))
         Catch
         End Try
-        If col <> -1 Then
+        If index <> -1 Then
             If remote = False Then
                 ' A cached icon still needs the display name of a local file.
                 m_iconExtractor.GetDisplayNameFromFilename(strName, displayName)
             End If
-            Return col
+            Return index
         Else
             ' Add the icon
             Dim iconHandle As Long
@@ -455,7 +455,7 @@ Public Class FormProgress
                     newItem.SubItems.Add(FormatBigNum(CLng(de.lSize / 1024 + 0.5)) & " " & ResMan.GetString("KB"))
                 End If
                 newItem.SubItems.Add("")
-                ' The Tag is read back into col2 to link rows to bars.
+                ' The Tag is read back into rowEntries to link rows to bars.
                 newItem.Tag = de
                 listFileTransfer.Items.Add(newItem)
             End If

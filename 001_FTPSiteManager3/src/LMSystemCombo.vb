@@ -154,10 +154,10 @@ Public Class LMSystemCombo
 
         Me.ComboBox1.Items.Add(New LMSystemComboItem(permanentDisplayNames(IMAGE_INDEXES.IMG_MY_COMPUTER), IMAGE_INDEXES.IMG_MY_COMPUTER, LM_ENTRY_LEVEL.COMPUTER, VD_MY_COMPUTER))
 
-        Dim strPath As String = ""
-        Dim myDrivesPath As String = FixDirBackSlash(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory))
+        Dim displayName As String = ""
+        Dim desktopPath As String = FixDirBackSlash(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory))
 
-        Dim strEntry As String = Dir(myDrivesPath & "*.*", FileAttribute.Directory)
+        Dim strEntry As String = Dir(desktopPath & "*.*", FileAttribute.Directory)
         Dim driveImgIndex As String
         Dim entriesCnt As Integer
 
@@ -165,23 +165,23 @@ Public Class LMSystemCombo
             Try
                 ' Dir with the Directory flag also returns files, so the attribute is checked
                 ' again.
-                If CBool(GetAttr(myDrivesPath & strEntry) And FileAttribute.Directory) Then
-                    driveImgIndex = GetBitmap(myDrivesPath & strEntry, strPath)
+                If CBool(GetAttr(desktopPath & strEntry) And FileAttribute.Directory) Then
+                    driveImgIndex = GetBitmap(desktopPath & strEntry, displayName)
 
-                    Me.ComboBox1.Items.Add(New LMSystemComboItem(strPath, driveImgIndex, LM_ENTRY_LEVEL.COMPUTER, myDrivesPath & strEntry))
+                    Me.ComboBox1.Items.Add(New LMSystemComboItem(displayName, driveImgIndex, LM_ENTRY_LEVEL.COMPUTER, desktopPath & strEntry))
 
-                    If (Not m_currentDir Is Nothing) AndAlso m_currentDir.StartsWith(myDrivesPath & strEntry & "\") Then
+                    If (Not m_currentDir Is Nothing) AndAlso m_currentDir.StartsWith(desktopPath & strEntry & "\") Then
                         ' The rest of the path starts and ends with "\", so the split has empty
                         ' first and last parts. "\a\b\" gives {"", "a", "b", ""} and adds "...\a\"
                         ' then "...\a\b\", at levels 4 and 5.
-                        Dim pathBrdns() As String = m_currentDir.Substring((myDrivesPath & strEntry).Length).Split("\")
-                        Dim newPath As String = myDrivesPath & strEntry & "\"
+                        Dim pathBrdns() As String = m_currentDir.Substring((desktopPath & strEntry).Length).Split("\")
+                        Dim newPath As String = desktopPath & strEntry & "\"
                         Dim j As Int32
                         For j = 1 To UBound(pathBrdns) - 1
                             newPath = FixDirBackSlash(newPath + pathBrdns(j))
 
-                            driveImgIndex = GetBitmap(newPath, strPath)
-                            Me.ComboBox1.Items.Add(New LMSystemComboItem(strPath, driveImgIndex, CType(LM_ENTRY_LEVEL.FOLDER + j, LM_ENTRY_LEVEL), newPath))
+                            driveImgIndex = GetBitmap(newPath, displayName)
+                            Me.ComboBox1.Items.Add(New LMSystemComboItem(displayName, driveImgIndex, CType(LM_ENTRY_LEVEL.FOLDER + j, LM_ENTRY_LEVEL), newPath))
                         Next
                     End If
                 End If
@@ -194,30 +194,30 @@ Public Class LMSystemCombo
 
         Try
             Using shellFolders As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion\Explorer\Shell Folders", False)
-                myDrivesPath = CType(shellFolders.GetValue("Common Desktop") + "\", String)
+                desktopPath = CType(shellFolders.GetValue("Common Desktop") + "\", String)
             End Using
             ' A new pattern restarts the enumeration, this time over the all-users desktop. Without
             ' one (Mono has none), strEntry stays "" and the loop below is skipped.
-            strEntry = Dir(myDrivesPath & "*.*", FileAttribute.Directory)
+            strEntry = Dir(desktopPath & "*.*", FileAttribute.Directory)
         Catch
         End Try
 
         Dim driveIndex As Int32
         While strEntry <> ""
             Try
-                If CBool(GetAttr(myDrivesPath & strEntry) And FileAttribute.Directory) Then
-                    driveImgIndex = GetBitmap(myDrivesPath & strEntry, strPath)
+                If CBool(GetAttr(desktopPath & strEntry) And FileAttribute.Directory) Then
+                    driveImgIndex = GetBitmap(desktopPath & strEntry, displayName)
 
-                    Me.ComboBox1.Items.Add(New LMSystemComboItem(strPath, driveImgIndex, LM_ENTRY_LEVEL.COMPUTER, myDrivesPath & strEntry))
+                    Me.ComboBox1.Items.Add(New LMSystemComboItem(displayName, driveImgIndex, LM_ENTRY_LEVEL.COMPUTER, desktopPath & strEntry))
 
-                    If (Not m_currentDir Is Nothing) AndAlso m_currentDir.StartsWith(myDrivesPath & strEntry & "\") Then
-                        Dim pathBrdns() As String = m_currentDir.Substring((myDrivesPath & strEntry).Length).Split("\")
-                        Dim newPath As String = myDrivesPath & strEntry & "\"
+                    If (Not m_currentDir Is Nothing) AndAlso m_currentDir.StartsWith(desktopPath & strEntry & "\") Then
+                        Dim pathBrdns() As String = m_currentDir.Substring((desktopPath & strEntry).Length).Split("\")
+                        Dim newPath As String = desktopPath & strEntry & "\"
                         For driveIndex = 1 To UBound(pathBrdns) - 1
                             newPath = FixDirBackSlash(newPath + pathBrdns(driveIndex))
 
-                            driveImgIndex = GetBitmap(newPath, strPath)
-                            Me.ComboBox1.Items.Add(New LMSystemComboItem(strPath, driveImgIndex, CType(LM_ENTRY_LEVEL.FOLDER + driveIndex, LM_ENTRY_LEVEL), newPath))
+                            driveImgIndex = GetBitmap(newPath, displayName)
+                            Me.ComboBox1.Items.Add(New LMSystemComboItem(displayName, driveImgIndex, CType(LM_ENTRY_LEVEL.FOLDER + driveIndex, LM_ENTRY_LEVEL), newPath))
                         Next
                     End If
                 End If
@@ -250,11 +250,11 @@ Public Class LMSystemCombo
             For maxRecurse = 1 To UBound(drivesBrdns) - 1
                 newDrivePath = FixDirBackSlash(newDrivePath + drivesBrdns(maxRecurse))
 
-                driveImgIndex = GetBitmap(newDrivePath, strPath)
+                driveImgIndex = GetBitmap(newDrivePath, displayName)
                 ' Inserted right after My Documents at index 1. The loop leaves maxRecurse at the
                 ' step count plus one.
                 Me.ComboBox1.Items.Insert(1 + maxRecurse, _
-                    New LMSystemComboItem(strPath, driveImgIndex, CType(LM_ENTRY_LEVEL.FOLDER + maxRecurse, LM_ENTRY_LEVEL), newDrivePath))
+                    New LMSystemComboItem(displayName, driveImgIndex, CType(LM_ENTRY_LEVEL.FOLDER + maxRecurse, LM_ENTRY_LEVEL), newDrivePath))
             Next
         End If
 
@@ -269,12 +269,12 @@ Public Class LMSystemCombo
         For driveIndex = 0 To logicalDrives.Length - 1
             strHdEntry = logicalDrives(driveIndex)
 
-            driveImgIndex = GetBitmap(strHdEntry, strPath)
+            driveImgIndex = GetBitmap(strHdEntry, displayName)
 
             ' driveCnt keeps the drives and their path steps in order, all placed before the
             ' desktop folders.
             Me.ComboBox1.Items.Insert(3 + driveCnt, _
-                New LMSystemComboItem(strPath, driveImgIndex, LM_ENTRY_LEVEL.DRIVES, strHdEntry))
+                New LMSystemComboItem(displayName, driveImgIndex, LM_ENTRY_LEVEL.DRIVES, strHdEntry))
             driveCnt = driveCnt + 1
 
             ' In VB, a Nothing string equals "", so this also skips a Nothing path.
@@ -292,10 +292,10 @@ Public Class LMSystemCombo
                         End If
                         newSubDrivePath = FixDirBackSlash(newSubDrivePath + subpathBrdns(brdnsCnt))
 
-                        driveImgIndex = GetBitmap(newSubDrivePath, strPath)
+                        driveImgIndex = GetBitmap(newSubDrivePath, displayName)
 
                         Me.ComboBox1.Items.Insert(3 + driveCnt, _
-                            New LMSystemComboItem(strPath, driveImgIndex, CType(LM_ENTRY_LEVEL.FOLDER + 1 + brdnsCnt, LM_ENTRY_LEVEL), newSubDrivePath))
+                            New LMSystemComboItem(displayName, driveImgIndex, CType(LM_ENTRY_LEVEL.FOLDER + 1 + brdnsCnt, LM_ENTRY_LEVEL), newSubDrivePath))
                         driveCnt = driveCnt + 1
                     Next
                 End If
