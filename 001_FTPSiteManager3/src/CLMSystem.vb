@@ -83,9 +83,7 @@ Namespace Global.LMFTPUtilWRP
                     hBitmap = MakeHandle(size, "folder")
                 End If
             Else
-                Dim hIcon As Long
-                GetIconFromName(path, size, hIcon)
-                hBitmap = hIcon
+                GetIconFromName(path, size, hBitmap)
             End If
         End Sub
 

@@ -150,7 +150,7 @@ Friend Class FormConfig
         txtFirewallAddress.Text = g_ftpConfig.firewallAddress
 
         'Display the firewall port
-        txtFirewallPort.Text = CStr(CInt(g_ftpConfig.firewallPort))
+        txtFirewallPort.Text = CStr(g_ftpConfig.firewallPort)
 
         'Display the firewall username
         txtUsername.Text = g_ftpConfig.firewallUsername

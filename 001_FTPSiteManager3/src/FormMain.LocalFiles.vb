@@ -253,8 +253,7 @@ Partial Public Class FormMain
 
         Dim str As String
         For i = 1 To Files.Count
-            Dim curDirEntry As DirEntry = Files.Item(i)
-            DirFile = curDirEntry
+            DirFile = Files.Item(i)
             str = ""
             Dim iIconIndex As Integer
             iIconIndex = GetLocalBitmap(DirFile, str, False)

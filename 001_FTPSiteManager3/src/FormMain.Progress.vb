@@ -207,8 +207,6 @@ Partial Public Class FormMain
 
     Public Function EstablishConnection(ByRef con As DALSATIXHostingServer, Optional ByVal showMsgs As Boolean = True) As Boolean
 
-        Dim path As String
-
         Cursor = Cursors.WaitCursor
 
         m_abortBatch = False

@@ -211,10 +211,7 @@ Partial Public Class FormMain
         Try
             ' search for remote matching files into colRemoteFiles
             ' display every item in listServer
-            Dim folderName As String
-            folderName = Me.GetRemoteDirectory()
-
-            GetRemoteFiles(folderName, False)
+            GetRemoteFiles(Me.GetRemoteDirectory(), False)
         Catch ex As Exception When m_abortBatch
             Me.Cursor = Me.DefaultCursor
             Exit Sub
@@ -276,10 +273,7 @@ Partial Public Class FormMain
     End Sub
 
     Private Function GetRemoteDirectory() As String
-        Dim path As String
-
-        path = cboRemoteDir.Text
-        Return path
+        Return cboRemoteDir.Text
     End Function
 
     Private Sub GetRemoteFiles(path As String, append As Boolean)

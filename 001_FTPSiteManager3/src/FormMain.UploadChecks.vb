@@ -624,8 +624,7 @@ Partial Public Class FormMain
             Dim de As DirEntry
             de.dType = DirEntryType.DET_FILE
             ' Le préfixe fait parti du path quand on requête la liste des fichiers du serveur distant
-            Dim strTemp As String = path & "\" & file.Name
-            de.filename = strTemp
+            de.filename = path & "\" & file.Name
             de.fullpath = file.FullName
             de.lSize = file.Length
             de.sDate = Format(file.LastWriteTime, "yyyy-MM-dd HH:mm:ss")
@@ -717,8 +716,7 @@ Partial Public Class FormMain
                 ' On veut créer un dossier distant avec contenu local
                 Dim de As DirEntry
                 de.dType = DirEntryType.DET_DIRECTORY
-                Dim strTemp As String = path & "\" & directoryInfo.Name
-                de.filename = strTemp
+                de.filename = path & "\" & directoryInfo.Name
                 de.fullpath = directoryInfo.FullName
                 de.lSize = 0
                 de.sDate = Format(directoryInfo.CreationTime, "yyyy-MM-dd HH:mm:ss")

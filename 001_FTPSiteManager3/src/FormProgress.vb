@@ -404,8 +404,7 @@ Public Class FormProgress
             InitBitmaps()
         End If
 
-        Dim colFiles As Collection = New Collection
-        colFiles = m_frmMain.GetColFilesToTransfer()
+        Dim colFiles As Collection = m_frmMain.GetColFilesToTransfer()
 
         ' Collection indices start at 1.
         For i = 1 To colFiles.Count

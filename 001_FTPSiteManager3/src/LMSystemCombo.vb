@@ -400,15 +400,15 @@ Public Class LMSystemCombo
         ' Added in IMAGE_INDEXES order, so image index and permanentDisplayNames index agree.
         m_iconExtractor.GetIconFromCLSID(0, 0, iconHandle, permanentDisplayName)
         imgSmallIcons.Images().Add(Image.FromHbitmap(New IntPtr(iconHandle)))
-        permanentDisplayNames(CType(IMAGE_INDEXES.IMG_DESKTOP, Int32)) = permanentDisplayName
+        permanentDisplayNames(IMAGE_INDEXES.IMG_DESKTOP) = permanentDisplayName
 
         m_iconExtractor.GetIconFromCLSID(5, 0, iconHandle, permanentDisplayName)
         imgSmallIcons.Images().Add(Image.FromHbitmap(New IntPtr(iconHandle)))
-        permanentDisplayNames(CType(IMAGE_INDEXES.IMG_MY_DOCUMENTS, Int32)) = permanentDisplayName
+        permanentDisplayNames(IMAGE_INDEXES.IMG_MY_DOCUMENTS) = permanentDisplayName
 
         m_iconExtractor.GetIconFromCLSID(17, 0, iconHandle, permanentDisplayName)
         imgSmallIcons.Images().Add(Image.FromHbitmap(New IntPtr(iconHandle)))
-        permanentDisplayNames(CType(IMAGE_INDEXES.IMG_MY_COMPUTER, Int32)) = permanentDisplayName
+        permanentDisplayNames(IMAGE_INDEXES.IMG_MY_COMPUTER) = permanentDisplayName
 
         RefreshComboItems()
 

@@ -283,8 +283,7 @@ Public Class MultiXceedSFtp
         Try
             Dim folder As SFtpFolder = New SFtpFolder(_xceedDic(0), _currentFolder)
             Dim item As AbstractFile = folder.GetFile(fileName)
-            Dim item2 As FileSystemItem = item
-            item2.SetName(_xceedEvents(0), Nothing, newFileName)
+            item.SetName(_xceedEvents(0), Nothing, newFileName)
         Catch ex As Exception
             ' Errors are not shown once the connection is marked as dropped.
             If Not _dropped Then
@@ -303,8 +302,7 @@ Public Class MultiXceedSFtp
         Try
             Dim folder As SFtpFolder = New SFtpFolder(_xceedDic(0), _currentFolder)
             Dim item As AbstractFolder = folder.GetFolder(fileName)
-            Dim item2 As FileSystemItem = item
-            item2.SetName(_xceedEvents(0), Nothing, newFileName)
+            item.SetName(_xceedEvents(0), Nothing, newFileName)
         Catch ex As Exception
             If Not _dropped Then
                 _frmMain.Exception(ex)
@@ -386,8 +384,8 @@ Public Class MultiXceedSFtp
         Try
             Dim folder = New SFtpFolder(_xceedDic(key), _currentFolder & "/" & newFolder)
             ' An existing folder is left as is, so creating it again still returns True.
-            If Not CType(folder, FileSystemItem).Exists Then
-                CType(folder, FileSystemItem).Create()
+            If Not folder.Exists Then
+                folder.Create()
             End If
         Catch ex As Exception
             If _frmMain.TransferInProgress Then
@@ -414,12 +412,10 @@ Public Class MultiXceedSFtp
             Try
                 If (folder) Then
                     Dim item As AbstractFolder = New SFtpFolder(_xceedDic(0), _currentFolder).GetFolder(fileName)
-                    Dim item2 As FileSystemItem = item
                     item.Delete()
                 Else
                     Dim item As AbstractFile = New SFtpFolder(_xceedDic(0), _currentFolder).GetFile(fileName)
-                    Dim item2 As FileSystemItem = item
-                    item2.Delete()
+                    item.Delete()
                 End If
                 success = True
             Catch ex As Exception
