@@ -310,7 +310,7 @@ Partial Public Class FormMain
         ' The item is added by hand instead of refreshing, so that BeginEdit can start a rename on
         ' it straight away.
         li = listLocal.Items.Add(newFolderName)
-        li.ImageIndex = 3
+        li.ImageIndex = IMAGE_INDEXES.IMG_FOLDER
         li.SubItems.Add("")
         li.SubItems.Add(ResMan.GetString("FileFolder"))
         li.SubItems.Add(Format(Now, "yyyy-MM-dd HH:mm:ss"))
@@ -554,7 +554,7 @@ Partial Public Class FormMain
         Cursor = DefaultCursor
         Dim li As ListViewItem
         li = listServer.Items.Add(newFolderName)
-        li.ImageIndex = 3
+        li.ImageIndex = IMAGE_INDEXES.IMG_FOLDER
         li.SubItems.Add("")
         li.SubItems.Add(ResMan.GetString("FileFolder"))
         li.SubItems.Add(Format(Now, "yyyy-MM-dd HH:mm:ss"))

@@ -223,7 +223,7 @@ Partial Public Class FormMain
         If GetLocalDirectory() = "<DESKTOP>" Then
             'Add my docs
             ListItem = listLocal.Items.Add(permanentDisplayNames(1))
-            ListItem.ImageIndex = 1 'system folder
+            ListItem.ImageIndex = IMAGE_INDEXES.IMG_MY_DOCUMENTS 'system folder
             DirFile = New DirEntry
             DirFile.dType = DirEntryType.DET_MY_DOCUMENTS
             DirFile.filename = permanentDisplayNames(1)
@@ -239,7 +239,7 @@ Partial Public Class FormMain
 
             'add my computer
             ListItem = listLocal.Items.Add(permanentDisplayNames(2))
-            ListItem.ImageIndex = 2 'computer
+            ListItem.ImageIndex = IMAGE_INDEXES.IMG_MY_COMPUTER 'computer
             DirFile = New DirEntry
             DirFile.dType = DirEntryType.DET_MY_COMPUTER
             DirFile.filename = permanentDisplayNames(2)
@@ -288,7 +288,7 @@ Partial Public Class FormMain
             ' suppress "..". This row carries no Tag, unlike the others.
             If di.Exists AndAlso Not di.Parent Is Nothing AndAlso di.Parent.Exists Then
                 ListItem = listLocal.Items.Insert(0, "..")
-                ListItem.ImageIndex = 3
+                ListItem.ImageIndex = IMAGE_INDEXES.IMG_FOLDER
             End If
         Catch
         End Try

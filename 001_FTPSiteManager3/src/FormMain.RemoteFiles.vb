@@ -200,7 +200,7 @@ Partial Public Class FormMain
                     lvi = listServer.Items.Add(conn.displayName)
                     ' Index 4 is the fifth image InitBitmaps adds, and index 3 used for ".." is
                     ' the fourth. Changing the order of adds there changes these icons.
-                    lvi.ImageIndex = 4
+                    lvi.ImageIndex = IMAGE_INDEXES.IMG_CONNECTION
                 End If
             Next
             Exit Sub
@@ -232,7 +232,7 @@ Partial Public Class FormMain
         ' ".." is offered everywhere except at "/".
         If (Not multiXceed.GetCurrentFolder() = "/") Then
             lvi = listServer.Items.Add("..")
-            lvi.ImageIndex = 3
+            lvi.ImageIndex = IMAGE_INDEXES.IMG_FOLDER
         End If
 
         Dim fsize As Long
@@ -250,7 +250,7 @@ Partial Public Class FormMain
                 lvi.SubItems.Add(Globals.FormatBigNum(fsize) + " " + ResMan.GetString("KB"))
             End If
             lvi.ImageIndex = GetLocalBitmap(entry, 1, True)
-            If (entry.dType = 0) Then
+            If (entry.dType = DirEntryType.DET_FILE) Then
                 lvi.SubItems.Add(GetFileType(entry.filename))
             Else
                 lvi.SubItems.Add(ResMan.GetString("FileFolder"))

@@ -42,25 +42,25 @@ Partial Public Class FormMain
             If Not remote Then
                 displayName = de.filename
             End If
-            Return 0
+            Return IMAGE_INDEXES.IMG_DESKTOP
         Else
             If de.dType = DirEntryType.DET_MY_DOCUMENTS Then
                 If Not remote Then
                     displayName = de.filename
                 End If
-                Return 1
+                Return IMAGE_INDEXES.IMG_MY_DOCUMENTS
             Else
                 If de.dType = DirEntryType.DET_MY_COMPUTER Then
                     If Not remote Then
                         displayName = de.filename
                     End If
-                    Return 2
+                    Return IMAGE_INDEXES.IMG_MY_COMPUTER
                 Else
                     If de.dType = DirEntryType.DET_DIRECTORY Then
                         If Not remote Then
                             displayName = de.filename
                         End If
-                        Return 3
+                        Return IMAGE_INDEXES.IMG_FOLDER
                     End If
                 End If
             End If
@@ -349,7 +349,7 @@ Partial Public Class FormMain
             If m_atRootRemote Then
                 'Add the new connection to the list on the right under the root folder
                 Dim lvi As ListViewItem = listServer.Items.Add(currentConnection.displayName)
-                lvi.ImageIndex = 4
+                lvi.ImageIndex = IMAGE_INDEXES.IMG_CONNECTION
                 lvi.Selected = True
             End If
             SaveConnections()

@@ -333,9 +333,9 @@ Public Class LMSystemCombo
 
             Dim msg1 As String
 
-            ' The closed box shows the full path for level 3 and deeper, and the display name
+            ' The closed box shows the full path for FOLDER level and deeper, and the display name
             ' otherwise.
-            If Not isInDropDown And Not itemStr.m_level < 3 Then
+            If Not isInDropDown And Not itemStr.m_level < LM_ENTRY_LEVEL.FOLDER Then
                 msg1 = itemStr.m_fullPath
             Else
                 msg1 = itemStr.m_text

@@ -697,7 +697,7 @@ Public Class MultiXceedFtp
 				Catch : End Try
 				Dim done As Boolean = Await Connect(key)
 				If done Then manualDispose = True
-				If _connected AndAlso tries < 1 Then
+				If _connected AndAlso tries < MAX_RETRIES Then
 					key = GetAvailableXceed()
 					_xceedDic(key).RepresentationType = GetRepresentationType(localFileName)
 					Return Await TransferFile(localFileName, remoteFileName, entry, key, upload, tries + 1)

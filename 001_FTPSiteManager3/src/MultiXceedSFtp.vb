@@ -424,11 +424,11 @@ Public Class MultiXceedSFtp
                 If _abort Then
                     success = True
                 Else
-                    ' The dialog runs on the UI thread. A result of 4 retries the delete, 3 stops
-                    ' the whole batch, and any other value skips this item.
+                    ' The dialog runs on the UI thread. Retry retries the delete, Abort stops the
+                    ' whole batch, and any other result skips this item.
                     Dim action As Integer = CInt(_frmMain.Invoke(Function() _frmMain.DeleteFailure(fileName)))
-                    If action <> 4 Then
-                        If action = 3 Then
+                    If action <> DialogResult.Retry Then
+                        If action = DialogResult.Abort Then
                             _abort = True
                         End If
                         success = True
