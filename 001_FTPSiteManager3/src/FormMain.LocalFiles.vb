@@ -58,7 +58,7 @@ Partial Public Class FormMain
     End Sub
 
     Private m_iconExtractor As New LMFTPUtilWRP.CLMSystem
-    Private m_help As LMFTPUtilWRP.CLMSystem = m_iconExtractor '->Removed second instantiation of CLMSystem
+    Private m_help As LMFTPUtilWRP.CLMSystem = m_iconExtractor
 
     Public Property TransferInProgress() As Boolean
         Get
