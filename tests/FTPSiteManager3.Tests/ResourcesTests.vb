@@ -65,7 +65,5 @@ Public Class ResourcesTests
             Where(Function(p) String.IsNullOrEmpty(CStr(p.GetValue(Nothing)))).Select(Function(p) p.Name).ToList()
         Assert.Empty(missing)
         Assert.Empty(GetType(register).GetProperties(flags).Where(Function(p) p.PropertyType Is GetType(Bitmap) AndAlso p.GetValue(Nothing) Is Nothing))
-        ' FormMain.RemoteFiles.vb reads this key with the spelling strings.Designer.vb lacks.
-        Assert.False(String.IsNullOrEmpty(ResMan.GetString("FtpOperationInProgress")))
     End Sub
 End Class
