@@ -114,7 +114,7 @@ Partial Public Class FormMain
         openServer_click(sender, e)
     End Sub
 
-    Private Sub RibbonTabPage1_Click(sender As Object, e As EventArgs) Handles RibbonTabPage1.MouseDown
+    Private Sub RibbonTabPage1_MouseDown(sender As Object, e As EventArgs) Handles RibbonTabPage1.MouseDown
         If Not listLocal.Focused Then
             listLocal.Focus()
         End If
